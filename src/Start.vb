@@ -40,7 +40,7 @@ Public Module Start
         swglobals.LoadCurrentPatient(patientId)
         gnCurrentCaseId = caseId
         swglobals.LoadCaseImages()
-        gMdiWindowHandle = New Form With {.IsMdiContainer = True, .Text = "Clinic", .WindowState = FormWindowState.Maximized}
+        gMdiWindowHandle = New Form With {.IsMdiContainer = True, .Text = "Clinic", .StartPosition = FormStartPosition.Manual, .Bounds = Screen.PrimaryScreen.WorkingArea}
         Return gMdiWindowHandle
     End Function
 

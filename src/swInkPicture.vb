@@ -42,6 +42,8 @@ Namespace Global.melralin.solutions.inkcontrols
         ''' </summary>
         Public Function GenerateCombinedImage2() As Image
             Dim bmp As New Bitmap(Image.Width, Image.Height)
+            ' Screen resolution, as a new bitmap gets on Windows (libgdiplus leaves it at 0).
+            bmp.SetResolution(96, 96)
             Using g As Graphics = Graphics.FromImage(bmp)
                 g.Clear(Color.White)
                 g.DrawImage(Image, 0, 0, Image.Width, Image.Height)

@@ -20,6 +20,7 @@ Namespace Global.Melralin.Solutions.swfrmStandard
         Protected inkForm As Microsoft.Ink.Ink
         Protected inkForm2 As Microsoft.Ink.Ink
         Public bSkipAuditSetting As Boolean
+        Public bSkipSave As Boolean
         Public Property AuditPatientId As Integer
         Public Property ZScreenId As Integer
         Public Property ZTableName As String = ""

@@ -123,7 +123,7 @@ Namespace Global.Melralin.Solutions.globals
         ''' </summary>
         Public Sub LoadCaseImages()
             gCaseImages.Clear()
-            Dim dr As SqlDataReader = dbHelper.ExecuteReader(gDBConnection1, CommandType.Text, CaseTypeSQL)
+            Dim dr As SqlDataReader = swdbhelper.dbHelper.ExecuteReader(gDBConnection1, CommandType.Text, CaseTypeSQL)
             Dim sPath As String
             While dr.Read
                 sPath = sNullToEmpty(dr("picture_path"))

@@ -381,33 +381,42 @@ Partial Class TdsSession
 		Return r.ToArray()
 	End Function
 
-	' COLMETADATA and ROW tokens for a PostgreSQL result, then DONE with the row count.
+	' COLMETADATA and ROW tokens for a PostgreSQL result, then DONE with the row count. The rows are
+	' read first: a bigint with no table column behind it (count(*), sum()) goes as int when it fits.
 	Private Sub WriteRows(ByVal r As NpgsqlDataReader)
 		Dim schema = r.GetColumnSchema()
 		Dim n As Integer = r.FieldCount
 		Dim kinds(n - 1) As Char
-		B(&H81) : U16(n)
 		For i As Integer = 0 To n - 1
 			Dim ft As Type = r.GetFieldType(i)
-			Dim k As Char = "t"c
-			If ft Is GetType(Integer) Then
-				k = "i"c
-			ElseIf ft Is GetType(Long) Then
-				k = If(schema(i).TableOID = 0, "i"c, "l"c)  ' count(*), sum(): int, as SQL Server gives
-			ElseIf ft Is GetType(Short) Then
-				k = "s"c
-			ElseIf ft Is GetType(Boolean) Then
-				k = "b"c
-			ElseIf ft Is GetType(Double) OrElse ft Is GetType(Single) OrElse ft Is GetType(Decimal) Then
-				k = "f"c
-			ElseIf ft Is GetType(DateTime) Then
-				k = "d"c
-			ElseIf ft Is GetType(Byte()) Then
-				k = "x"c
-			End If
-			kinds(i) = k
+			kinds(i) = "t"c
+			If ft Is GetType(Integer) Then kinds(i) = "i"c
+			If ft Is GetType(Long) Then kinds(i) = If(schema(i).TableOID = 0, "i"c, "l"c)
+			If ft Is GetType(Short) Then kinds(i) = "s"c
+			If ft Is GetType(Boolean) Then kinds(i) = "b"c
+			If ft Is GetType(Double) OrElse ft Is GetType(Single) OrElse ft Is GetType(Decimal) Then kinds(i) = "f"c
+			If ft Is GetType(DateTime) OrElse ft Is GetType(DateOnly) Then kinds(i) = "d"c
+			If ft Is GetType(Byte()) Then kinds(i) = "x"c
+		Next
+		Dim rows As New List(Of Object())
+		Do While (rowLimit = 0 OrElse rows.Count < rowLimit) AndAlso r.Read()
+			Dim row(n - 1) As Object
+			For i As Integer = 0 To n - 1
+				If r.IsDBNull(i) Then Continue For
+				Select Case kinds(i)
+					Case "f"c : row(i) = r.GetDouble(i)
+					Case "d"c : row(i) = r.GetDateTime(i)
+					Case "t"c : row(i) = Convert.ToString(r.GetValue(i), CultureInfo.InvariantCulture)
+					Case Else : row(i) = r.GetValue(i)
+				End Select
+				If kinds(i) = "i"c AndAlso TypeOf row(i) Is Long AndAlso (CLng(row(i)) > Integer.MaxValue OrElse CLng(row(i)) < Integer.MinValue) Then kinds(i) = "l"c
+			Next
+			rows.Add(row)
+		Loop
+		B(&H81) : U16(n)
+		For i As Integer = 0 To n - 1
 			I32(0) : U16(1)  ' user type, nullable
-			Select Case k
+			Select Case kinds(i)
 				Case "i"c : B(&H26) : B(4)
 				Case "l"c : B(&H26) : B(8)
 				Case "s"c : B(&H26) : B(2)
@@ -419,28 +428,27 @@ Partial Class TdsSession
 			End Select
 			BStr(r.GetName(i))
 		Next
-		Dim rows As Integer = 0
-		Do While (rowLimit = 0 OrElse rows < rowLimit) AndAlso r.Read()
+		For Each row As Object() In rows
 			B(&HD1)
 			For i As Integer = 0 To n - 1
-				If r.IsDBNull(i) Then
+				Dim v As Object = row(i)
+				If v Is Nothing Then
 					If kinds(i) = "x"c OrElse kinds(i) = "t"c Then I64(-1) Else B(0)
 					Continue For
 				End If
 				Select Case kinds(i)
-					Case "i"c : B(4) : I32(Convert.ToInt32(r.GetValue(i)))
-					Case "l"c : B(8) : I64(r.GetInt64(i))
-					Case "s"c : B(2) : bw.Write(r.GetInt16(i))
-					Case "b"c : B(1) : B(If(r.GetBoolean(i), 1, 0))
-					Case "f"c : B(8) : bw.Write(r.GetDouble(i))
-					Case "d"c : B(8) : WriteDate(r.GetDateTime(i))
-					Case "x"c : Plp(r.GetFieldValue(Of Byte())(i))
-					Case Else : Plp(Encoding.Unicode.GetBytes(Convert.ToString(r.GetValue(i), CultureInfo.InvariantCulture)))
+					Case "i"c : B(4) : I32(Convert.ToInt32(v))
+					Case "l"c : B(8) : I64(Convert.ToInt64(v))
+					Case "s"c : B(2) : bw.Write(CShort(v))
+					Case "b"c : B(1) : B(If(CBool(v), 1, 0))
+					Case "f"c : B(8) : bw.Write(CDbl(v))
+					Case "d"c : B(8) : WriteDate(CDate(v))
+					Case "x"c : Plp(CType(v, Byte()))
+					Case Else : Plp(Encoding.Unicode.GetBytes(CStr(v)))
 				End Select
 			Next
-			rows += 1
-		Loop
-		StatementDone(&HC1, rows)
+		Next
+		StatementDone(&HC1, rows.Count)
 	End Sub
 
 	' datetime: days since 1900-01-01 and 1/300 seconds since midnight.
