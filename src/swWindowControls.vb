@@ -58,6 +58,18 @@ Namespace Global.Melralin.Solutions.swWindowControls
 
     Public Class swRichTextBox
         Inherits RichTextBox
+
+        ''' <summary>
+        ''' Setting Nothing empties the box, as it does on Windows (Mono's RichTextBox throws).
+        ''' </summary>
+        Public Shadows Property Rtf As String
+            Get
+                Return MyBase.Rtf
+            End Get
+            Set(ByVal value As String)
+                If value Is Nothing Then Text = "" Else MyBase.Rtf = value
+            End Set
+        End Property
         Public Property ZColumnName As String
         Public Property ZTableName As String
         Public Property ZIsKey As Boolean

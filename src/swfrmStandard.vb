@@ -26,6 +26,9 @@ Namespace Global.Melralin.Solutions.swfrmStandard
         Public Property ZTableName As String = ""
 
         Public Sub New()
+            ' The screens are laid out for Windows fonts; scaling them to this machine's font
+            ' metrics would change the sizes the screens set.
+            AutoScale = False
             myDataset = New DataSet
             pnlStandard = New swPanel With {.Dock = DockStyle.Left, .Width = 80}
             swButtonClose = New swButton With {.Text = "Close", .Dock = DockStyle.Bottom, .Height = 40}

@@ -1,0 +1,58 @@
+Imports C1.Win.C1FlexGrid
+
+''' <summary>The Summary 1 tab, as the screen opens on a patient's latest visit.</summary>
+Public Class Summary1Tests
+    Inherits TestBase
+
+    <Fact>
+    Public Sub OpensOnTheVisitWithItsSummary()
+        Dim frm = OpenSummary(1, 1, 6)
+        Ui(Sub()
+               Dim screen As Rectangle = Windows.Forms.Screen.GetBounds(swglobals.gMdiWindowHandle)
+               Assert.Equal(screen.Width - 12, frm.Width)
+               Assert.Equal(screen.Height - 140, frm.Height)
+               Assert.StartsWith("Patient Travel Card (Next Appointment: " & Today.AddDays(3).ToString("MM/dd/yy"), frm.Text)
+               Dim tabs = Field(Of TabControl)(frm, "SwTabControl1")
+               Assert.Equal({"Summary 1", "Summary 2", "History", "Trends", "Notes"}, tabs.TabPages.Cast(Of TabPage).Select(Function(p) p.Text).ToArray)
+
+               Dim treatments = Field(Of C1FlexGrid)(frm, "fgTreatments")
+               Assert.Equal("C5", treatments(1, 0))
+               Assert.Equal("Right", treatments(1, 1))
+               Assert.Contains("Hot Pack" & vbCrLf & "10 min moist heat", Enumerable.Range(1, treatments.Rows.Count - 1).Select(Function(r) CStr(treatments(r, 2))))
+               Assert.Equal("Well, no soreness", Field(Of TextBox)(frm, "txtTolerated").Text)
+
+               Dim complaints = Field(Of C1FlexGrid)(frm, "fgComplaints")
+               Assert.Equal(5, complaints.Rows.Count)
+               Assert.StartsWith("1. Low Back" & vbCrLf & "Constant aching low back pain", CStr(complaints(1, 1)))
+               Assert.Equal(swglobals.gCheckedColor1, complaints.GetCellStyle(1, 0).BackColor)
+               Assert.Equal(swglobals.gCheckedColor2, complaints.GetCellStyle(2, 0).BackColor)
+               Assert.Equal(swglobals.gCheckedColor3, complaints.GetCellStyle(3, 0).BackColor)
+
+               Dim diagnosis As String = Field(Of TextBox)(frm, "txtDiagnosis").Text
+               Assert.Contains("S33.5XXA" & vbTab & "2 - " & Today.AddDays(-85).ToShortDateString & vbTab & "Sprain of ligaments of lumbar spine", diagnosis)
+               Assert.Equal("Osteopenia: no high-velocity thrusts to the thoracic spine.", Field(Of TextBox)(frm, "txtContraindications").Text)
+
+               Assert.Equal("Visits: 6 / 8", Field(Of Label)(frm, "txtVisitCount").Text)
+               Assert.Equal("***", Field(Of Label)(frm, "txtOverVisitsAllowed").Text)
+               Assert.Equal(Today.AddDays(-85).ToShortDateString, Field(Of Label)(frm, "lblLastExam").Text)
+               Assert.Equal("5", Field(Of Label)(frm, "lblVisitsSince").Text)
+
+               Dim picture = Field(Of melralin.solutions.inkcontrols.swInkPicture)(frm, "ipMain")
+               Assert.Equal(3, picture._InkOverlay.Ink.Strokes.Count)
+               Assert.True(Field(Of PictureBox)(frm, "picMain").Visible)
+           End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub WithoutStructuredComplaintsShowsTheChiefComplaintText()
+        Dim frm = OpenSummary(2, 3, 10)
+        Ui(Sub()
+               Dim text = Field(Of TextBox)(frm, "txtChiefComplaints")
+               Assert.True(text.Visible)
+               Assert.StartsWith("Tension headaches three to four times a week", text.Text)
+               Assert.False(Field(Of C1FlexGrid)(frm, "fgComplaints").Visible)
+               Assert.Equal("Visits: 6", Field(Of Label)(frm, "txtVisitCount").Text)
+           End Sub)
+    End Sub
+
+End Class
