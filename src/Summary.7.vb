@@ -118,7 +118,7 @@ Partial Public Class Summary
                     PlanString = Comments
                 Else
                     ' Three paragraph breaks set the plan comments apart from the treatment list.
-                    PlanString = PlanString & " \par \par \par" & Comments
+                    PlanString = PlanString & " \par \par \par " & Comments
                 End If
             End If
         End While

@@ -197,7 +197,7 @@ Namespace Global.Melralin.Solutions.globals
         ''' duration, diagnosis code and purpose where given.
         ''' </summary>
         Public Function FormatSelectedTreatment(ByVal Description As String, ByVal FreqCount As String, ByVal Freq As String, ByVal FreqTime As String, ByVal FreqDuration As String, ByVal FreqDurationSpan As String, ByVal DiagnosticId As String, ByVal Purpose As String, ByVal Format As Integer) As String
-            Dim s As String = "\b " & Description & "\b0"
+            Dim s As String = "\b " & Description & "\b0 "
             If FreqCount <> "" Then s &= " " & FreqCount & " " & Freq & " " & FreqTime
             If FreqDuration <> "" Then s &= " for " & FreqDuration & " " & FreqDurationSpan
             If DiagnosticId <> "" AndAlso DiagnosticId <> "0" Then

@@ -981,7 +981,7 @@ Namespace C1.Win.C1FlexGrid
         End Property
 
         ''' <summary>Styles as text: one "Name{Key:Value;...}" per style, separated by tabs, e.g.
-        ''' "Normal{WordWrap:True;}	Fixed{BackColor:Control;Border:Flat,1,ControlDark,Both;}".</summary>
+        ''' "Normal{WordWrap:True;}(tab)Fixed{BackColor:Control;Border:Flat,1,ControlDark,Both;}".</summary>
         Public WriteOnly Property StyleInfo() As String
             Set(ByVal value As String)
                 For Each m As Match In Regex.Matches(value, "(\w+)\s*\{((?:[^}""]|""[^""]*"")*)\}")
@@ -1495,7 +1495,13 @@ Namespace C1.Win.C1FlexGrid
                     inner.X += CheckSize + 3
                     inner.Width -= CheckSize + 3
                 End If
-                If img IsNot Nothing AndAlso st.ImageAlign <> ImageAlignEnum.Hide Then DrawImage(g, img, inner, st.ImageAlign)
+                If img IsNot Nothing AndAlso st.ImageAlign <> ImageAlignEnum.Hide Then
+                    Try
+                        DrawImage(g, img, inner, st.ImageAlign)
+                    Catch ex As ArgumentException
+                        ' The image was disposed while the grid still holds it: nothing to draw.
+                    End Try
+                End If
                 If Not String.IsNullOrEmpty(text) Then
                     Using sf As StringFormat = MakeFormat(st, IsNumber(Item(r, c))), b As New SolidBrush(st.ForeColor)
                         g.DrawString(text, st.Font, b, New RectangleF(inner.X, inner.Y, inner.Width, inner.Height), sf)

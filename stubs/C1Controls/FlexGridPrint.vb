@@ -56,8 +56,30 @@ Namespace C1.Win.C1FlexGrid
 
         Protected Overrides Sub OnPrintPage(ByVal e As PrintPageEventArgs)
             MyBase.OnPrintPage(e)
-            Dim g As Graphics = e.Graphics
-            Dim mb As Rectangle = e.MarginBounds
+            If PrintController.IsPreview Then
+                DrawPage(e.Graphics, e.MarginBounds)
+            Else
+                ' Mono's libgdiplus misplaces text drawn on printer pages, so the page is drawn on
+                ' a 200 dpi bitmap (whose units are also hundredths of an inch) and printed whole.
+                Dim ps As PageSettings = e.PageSettings
+                Dim w As Integer = If(ps.Landscape, ps.PaperSize.Height, ps.PaperSize.Width)
+                Dim h As Integer = If(ps.Landscape, ps.PaperSize.Width, ps.PaperSize.Height)
+                Using bmp As New Bitmap(w * 2, h * 2)
+                    bmp.SetResolution(100, 100)
+                    Using g As Graphics = Graphics.FromImage(bmp)
+                        g.Clear(Color.White)
+                        g.ScaleTransform(2, 2)
+                        DrawPage(g, e.MarginBounds)
+                    End Using
+                    e.Graphics.DrawImage(bmp, New Rectangle(0, 0, w, h))
+                End Using
+            End If
+            _page += 1
+            e.HasMorePages = _page < _pages.Count
+        End Sub
+
+        ''' <summary>Draws header, footer and this page's cells in hundredths of an inch.</summary>
+        Private Sub DrawPage(ByVal g As Graphics, ByVal mb As Rectangle)
             Dim hf As Font = If(_p.HeaderFont, _grid.Font), ff As Font = If(_p.FooterFont, _grid.Font)
             Dim hh As Integer = DrawParts(g, _p.Header, hf, mb, False)
             Dim fh As Integer = DrawParts(g, _p.Footer, ff, mb, False)
@@ -65,20 +87,17 @@ Namespace C1.Win.C1FlexGrid
             If _pages Is Nothing Then Paginate(area)
             DrawParts(g, _p.Header, hf, New Rectangle(mb.X, mb.Y, mb.Width, hh), True)
             DrawParts(g, _p.Footer, ff, New Rectangle(mb.X, mb.Bottom - fh, mb.Width, fh), True)
-            If _pages.Count > 0 Then
-                Dim pg() As Integer = _pages(_page)
-                Dim fr As Integer = _grid.Rows.FixedCount, fc As Integer = _grid.Cols.FixedCount
-                Dim fhy As Integer = _rowTop(fr), fwx As Integer = _colLeft(fc)
-                Dim w As Integer = fwx + _colLeft(pg(3) + 1) - _colLeft(pg(2))
-                Dim h As Integer = fhy + _rowTop(pg(1) + 1) - _rowTop(pg(0))
-                Dim state As Drawing2D.GraphicsState = g.Save()
-                g.TranslateTransform(area.X, area.Y)
-                g.ScaleTransform(_scale, _scale)
-                _grid.PaintGrid(g, _rowTop, _colLeft, pg(0), pg(1), pg(2), pg(3), fwx - _colLeft(pg(2)), fhy - _rowTop(pg(0)), New Rectangle(0, 0, w, h), True)
-                g.Restore(state)
-            End If
-            _page += 1
-            e.HasMorePages = _page < _pages.Count
+            If _pages.Count = 0 Then Return
+            Dim pg() As Integer = _pages(_page)
+            Dim fr As Integer = _grid.Rows.FixedCount, fc As Integer = _grid.Cols.FixedCount
+            Dim fhy As Integer = _rowTop(fr), fwx As Integer = _colLeft(fc)
+            Dim w As Integer = fwx + _colLeft(pg(3) + 1) - _colLeft(pg(2))
+            Dim h As Integer = fhy + _rowTop(pg(1) + 1) - _rowTop(pg(0))
+            Dim state As Drawing2D.GraphicsState = g.Save()
+            g.TranslateTransform(area.X, area.Y)
+            g.ScaleTransform(_scale, _scale)
+            _grid.PaintGrid(g, _rowTop, _colLeft, pg(0), pg(1), pg(2), pg(3), fwx - _colLeft(pg(2)), fhy - _rowTop(pg(0)), New Rectangle(0, 0, w, h), True)
+            g.Restore(state)
         End Sub
 
         ''' <summary>Measures (draw = False) or draws the tab-separated parts of a header or footer;

@@ -77,12 +77,12 @@ Namespace C1.Win.C1Preview
             AddHandler _bars.Page.SinglePage.Click, Sub() SetLayout(1, 1)
             AddHandler _bars.Page.TwoPages.Click, Sub() SetLayout(2, 1)
             AddHandler _bars.Page.FourPages.Click, Sub() SetLayout(2, 2)
-            AddHandler _bars.Zoom.ZoomIn.Click, Sub() SetZoom(_preview.Zoom * 1.25)
-            AddHandler _bars.Zoom.ZoomOut.Click, Sub() SetZoom(_preview.Zoom / 1.25)
+            AddHandler _bars.Zoom.ZoomIn.Click, Sub() SetZoom(CurrentZoom() * 1.25)
+            AddHandler _bars.Zoom.ZoomOut.Click, Sub() SetZoom(CurrentZoom() / 1.25)
             AddHandler _bars.Zoom.ZoomFactor.SelectedIndexChanged, Sub() ZoomFromText()
             AddHandler _bars.Zoom.ZoomFactor.KeyDown, Sub(s As Object, k As KeyEventArgs) If k.KeyCode = Keys.Enter Then ZoomFromText()
             AddHandler _bars.Zoom.DropZoomFactor.DropDownItemClicked, Sub(s As Object, e As ToolStripItemClickedEventArgs) DropZoom(e.ClickedItem.Text)
-            AddHandler _preview.MouseDown, Sub(s As Object, e As MouseEventArgs) If _bars.Zoom.ZoomTool.Checked Then SetZoom(_preview.Zoom * If(e.Button = MouseButtons.Right, 0.8, 1.25))
+            AddHandler _preview.MouseDown, Sub(s As Object, e As MouseEventArgs) If _bars.Zoom.ZoomTool.Checked Then SetZoom(CurrentZoom() * If(e.Button = MouseButtons.Right, 0.8, 1.25))
             AddHandler _preview.StartPageChanged, Sub() ShowPage()
             AddHandler _nav.SelectedIndexChanged, Sub() If Not _syncing AndAlso _nav.SelectedIndex >= 0 Then GoToPage(_nav.SelectedIndex)
         End Sub
@@ -211,13 +211,25 @@ Namespace C1.Win.C1Preview
             If _doc Is Nothing Then Return
             ' The preview leaves its own controller on the document; print through the standard one.
             Dim old As PrintController = _doc.PrintController
+            Dim ps As PageSettings = _doc.DefaultPageSettings, paper As PaperSize = ps.PaperSize
+            ' Under Mono, CUPS turns every landscape page after the first; landscape is printed
+            ' on turned paper instead, which gives the same pages.
+            Dim turn As Boolean = ps.Landscape AndAlso Type.GetType("Mono.Runtime") IsNot Nothing
             Try
+                If turn Then
+                    ps.Landscape = False
+                    ps.PaperSize = New PaperSize(paper.PaperName, paper.Height, paper.Width)
+                End If
                 _doc.PrintController = New StandardPrintController
                 _doc.Print()
             Catch ex As Exception
                 MessageBox.Show(ex.Message, "Print")
             Finally
                 _doc.PrintController = old
+                If turn Then
+                    ps.PaperSize = paper
+                    ps.Landscape = True
+                End If
             End Try
         End Sub
 
@@ -243,6 +255,13 @@ Namespace C1.Win.C1Preview
             ShowPage()
         End Sub
 
+        ''' <summary>The zoom in use; with AutoZoom, the one that fits the pages in the pane.</summary>
+        Private Function CurrentZoom() As Double
+            If Not _preview.AutoZoom OrElse _doc Is Nothing Then Return _preview.Zoom
+            Dim b As Rectangle = _doc.DefaultPageSettings.Bounds
+            Return Math.Min(_preview.ClientSize.Width / (b.Width * _preview.Columns + 20), _preview.ClientSize.Height / (b.Height * _preview.Rows + 20))
+        End Function
+
         Private Sub ZoomFromText()
             Dim v As Double
             If Double.TryParse(_bars.Zoom.ZoomFactor.Text.Replace("%", "").Trim, v) AndAlso v > 0 Then SetZoom(v / 100)
@@ -253,8 +272,7 @@ Namespace C1.Win.C1Preview
                 _preview.AutoZoom = True
                 ShowPage()
             ElseIf choice = "Page width" Then
-                Dim w As Integer = _doc.DefaultPageSettings.Bounds.Width * _preview.Columns
-                SetZoom((_preview.ClientSize.Width - 30) / (w * 0.96))
+                SetZoom((_preview.ClientSize.Width - 30) / (_doc.DefaultPageSettings.Bounds.Width * _preview.Columns))
             Else
                 SetZoom(1)
             End If
@@ -303,9 +321,14 @@ Namespace C1.Win.C1Preview
             End Sub
         End Class
 
-        ''' <summary>Text selection and search are not supported; the bar holds no items.</summary>
+        ''' <summary>Text selection and search are not supported: the bar holds no items and
+        ''' starts hidden.</summary>
         Public Class TextToolBar
             Inherits PreviewToolBar
+
+            Public Sub New()
+                ToolStrip.Visible = False
+            End Sub
         End Class
 
         Public Class ZoomToolBar

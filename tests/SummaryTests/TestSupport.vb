@@ -56,10 +56,11 @@ Public MustInherit Class TestBase
         ready.WaitOne()
     End Sub
 
-    ''' <summary>Reloads db/schema.sql and db/sample.sql into clinic_test.</summary>
+    ''' <summary>Reloads db/schema.sql and db/sample.sql into the test database.</summary>
     Public Shared Sub ResetDatabase()
         Dim root As String = RepoRoot()
-        Dim psi As New ProcessStartInfo("psql", "-q -v ON_ERROR_STOP=1 -h 127.0.0.1 -U clinic -d clinic_test -f db/schema.sql -f db/sample.sql") With {
+        Dim db As String = New SqlClient.SqlConnectionStringBuilder(Configuration.ConfigurationManager.ConnectionStrings("clinic").ConnectionString).InitialCatalog
+        Dim psi As New ProcessStartInfo("psql", "-q -v ON_ERROR_STOP=1 -h 127.0.0.1 -U clinic -d " & db & " -f db/schema.sql -f db/sample.sql") With {
             .WorkingDirectory = root, .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
         psi.EnvironmentVariables("PGPASSWORD") = "clinic"
         Using p As Process = Process.Start(psi)

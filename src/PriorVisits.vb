@@ -1,89 +1,7 @@
 Imports System.Data.SqlClient
-Imports System.IO
 Imports Melralin.Solutions.globals
 
 Namespace Global.Melralin.Solutions.chirowrite.patient
-
-    ''' <summary>
-    ''' Shows a note that goes with an image: the visit's x-ray text.
-    ''' </summary>
-    Public Class AssociatedNote
-        Inherits Form
-
-        Public ReadOnly txtNote As New TextBox With {.Dock = DockStyle.Fill, .Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Vertical}
-
-        Public Sub New(ByVal NoteText As String)
-            Text = "Associated Note"
-            Size = New Size(500, 350)
-            txtNote.Text = NoteText
-            Controls.Add(txtNote)
-        End Sub
-    End Class
-
-    ''' <summary>
-    ''' A viewer of one of the patient's images, at the size of the window.
-    ''' </summary>
-    Public Class PatientImagesMockup
-        Inherits Form
-
-        Public ReadOnly picImage As New PictureBox With {.Dock = DockStyle.Fill, .SizeMode = PictureBoxSizeMode.Zoom}
-
-        Public Sub New(ByVal PatientId As Integer, ByVal ImageId As String, ByVal Image As Image, ByVal NarrativePath As String, ByVal VisitId As Integer)
-            Text = "Image " & ImageId & If(NarrativePath <> "", " (" & NarrativePath & ")", "")
-            Size = New Size(700, 600)
-            picImage.Image = Image
-            Controls.Add(picImage)
-        End Sub
-    End Class
-
-    ''' <summary>
-    ''' Shows the text of one alert: a positive id is a patient alert, a negative one a case alert.
-    ''' </summary>
-    Public Class AlertViewer
-        Inherits Form
-
-        Public ReadOnly txtAlert As New TextBox With {.Dock = DockStyle.Fill, .Multiline = True, .ReadOnly = True, .Font = New Font("Microsoft Sans Serif", 12)}
-
-        Public Sub New(ByVal PatientId As Integer, ByVal AlertId As Integer, ByVal Show As Integer)
-            Size = New Size(450, 250)
-            StartPosition = FormStartPosition.CenterScreen
-            Controls.Add(txtAlert)
-            Dim cmd As New SqlCommand("select description, alert_text from " & If(AlertId > 0, "patient_alerts", "case_alerts") & " where alert_id = @alert_id", gDBConnection3)
-            cmd.Parameters.AddWithValue("@alert_id", Math.Abs(AlertId))
-            Dim dr As SqlDataReader = cmd.ExecuteReader()
-            If dr.Read Then
-                Text = "Alert: " & swglobals.sNullToEmpty(dr(0))
-                txtAlert.Text = swglobals.sNullToEmpty(dr(1))
-            End If
-            dr.Close()
-        End Sub
-    End Class
-
-    ''' <summary>
-    ''' The visit dates of a case, marked in bold on a calendar that opens on the latest one.
-    ''' </summary>
-    Public Class PatientCalendar
-        Inherits Form
-
-        Public ReadOnly calVisits As New MonthCalendar With {.Dock = DockStyle.Fill, .CalendarDimensions = New Size(3, 2)}
-
-        Public Sub New(ByVal Owner As Form, ByVal PatientId As Integer, ByVal CaseId As Integer)
-            Text = "Visit Dates"
-            Controls.Add(calVisits)
-            ClientSize = calVisits.Size
-            Dim dates As New List(Of Date)
-            Dim cmd As New SqlCommand("select visit_date from visits where patient_id = @patient_id and case_id = @case_id order by visit_date", gDBConnection3)
-            cmd.Parameters.AddWithValue("@patient_id", PatientId)
-            cmd.Parameters.AddWithValue("@case_id", CaseId)
-            Dim dr As SqlDataReader = cmd.ExecuteReader()
-            While dr.Read
-                dates.Add(swglobals.dtNullToEmpty(dr(0)).Date)
-            End While
-            dr.Close()
-            calVisits.BoldedDates = dates.ToArray
-            If dates.Count > 0 Then calVisits.SetDate(dates(dates.Count - 1))
-        End Sub
-    End Class
 
     ''' <summary>
     ''' Copies visits. Given a visit date it copies the case's latest visit before that date into
@@ -190,31 +108,6 @@ Namespace Global.Melralin.Solutions.chirowrite.patient
             cmd.Parameters.AddWithValue("@visit_date", visitDate)
             cmd.Parameters.AddWithValue("@source_id", sourceId)
             cmd.ExecuteNonQuery()
-        End Sub
-    End Class
-
-    ''' <summary>
-    ''' The X-ray exchange file of a patient: images that the X-ray system leaves in the folder
-    ''' gXrayExchangePath\patientId.
-    ''' </summary>
-    Public Class BiokinemetricsPatientInfoFile
-
-        Private ReadOnly _patientId As Integer
-
-        Public Sub New(ByVal PatientId As Integer)
-            _patientId = PatientId
-        End Sub
-
-        ''' <summary>
-        ''' Registers each image of the exchange folder in patient_images once, shown on the
-        ''' summary when ShowOnSummary.
-        ''' </summary>
-        Public Sub ImportXray(ByVal ShowOnSummary As Boolean)
-            Dim folder As String = gXrayExchangePath & "\" & _patientId.ToString
-            If gXrayExchangePath = "" OrElse Not Directory.Exists(folder) Then Exit Sub
-            For Each file As String In Directory.GetFiles(folder)
-                swglobals.RegisterPatientImage(_patientId, folder & "\" & Path.GetFileName(file), "X-Ray " & Path.GetFileNameWithoutExtension(file), ShowOnSummary)
-            Next
         End Sub
     End Class
 
