@@ -55,4 +55,40 @@ Public Class Summary1Tests
            End Sub)
     End Sub
 
+    <Fact>
+    Public Sub VisitCountFollowsTheCaseRules()
+        ' Case 2 counts from its visit_count_start_dt.
+        Dim frm = OpenSummary(1, 2, 8)
+        Ui(Sub() Assert.Equal("Visits: 1 / 12", Field(Of Label)(frm, "txtVisitCount").Text))
+        ' At the limit the count turns red; a case without an exam has no last exam.
+        Scalar("update cases set visits_allowed = 6 where case_id = 1; update visits set visit_type_id = 2 where visit_id = 1")
+        frm = OpenSummary(1, 1, 6)
+        Ui(Sub()
+               Assert.Equal(Color.Red, Field(Of Label)(frm, "txtVisitCount").ForeColor)
+               Assert.Equal("N/A", Field(Of Label)(frm, "lblLastExam").Text)
+           End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PictureIsTheCaseTypePictureWithTheInkOverIt()
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "casetype1.bmp")
+        Using b As New Bitmap(300, 400)
+            Using g As Graphics = Graphics.FromImage(b)
+                g.Clear(Color.Yellow)
+            End Using
+            b.Save(file)
+        End Using
+        Scalar("update case_type set picture_path = '" & file & "' where case_type_id = 1")
+        Ui(Sub() swglobals.LoadCaseImages())
+        Dim frm = OpenSummary(1, 1, 6)
+        Ui(Sub()
+               Dim ip = Field(Of melralin.solutions.inkcontrols.swInkPicture)(frm, "ipMain")
+               Dim combined As Bitmap = CType(ip.GenerateCombinedImage2(), Bitmap)
+               Assert.Equal(Color.Yellow.ToArgb, combined.GetPixel(5, 5).ToArgb)
+               Dim stroke = ip._InkOverlay.Ink.Strokes(0)
+               Dim p As Point = stroke.GetPoints()(1)
+               Assert.Equal(stroke.DrawingAttributes.Color.ToArgb, combined.GetPixel(p.X, p.Y).ToArgb)
+           End Sub)
+    End Sub
+
 End Class
