@@ -556,3 +556,16 @@ insert into keys (table_name, column_name, last_key)
     union all select 'checked_in', 'checked_in_id', coalesce(max(checked_in_id), 0) + 1 from checked_in
     union all select 'phys_exam_daily_treatments_detail', 'daily_id', coalesce(max(daily_id), 0) + 1 from phys_exam_daily_treatments_detail
     union all select 'scenario', 'scenario_id', coalesce(max(scenario_id), 0) + 1 from scenario;
+
+-- issue 5
+-- Patient 4 (Linda Novak): case 6, no visits yet (SOAP/Exam Today make the first one); an
+-- appointment today for the scheduler link.
+insert into patient (patient_id, first_name, last_name, birth_dt, office_id) values
+    (4, 'Linda', 'Novak', '1969-02-17', 1);
+insert into cases (case_id, patient_id, case_type_id, provider_id, office_id, status, case_description, create_dt) values
+    (6, 4, 3, 2, 1, 'Active', 'New patient', current_date);
+insert into appointments (appointment_id, patient_id, case_id, start_dt, status_id, visit_id, reason) values
+    (8, 4, 6, current_date + time '08:00', 1, null, 'New patient exam');
+update keys set last_key = (select max(case_id) + 1 from cases) where table_name = 'cases';
+update keys set last_key = (select max(patient_id) + 1 from patient) where table_name = 'patient';
+update keys set last_key = (select max(appointment_id) + 1 from appointments) where table_name = 'appointments';

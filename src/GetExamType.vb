@@ -10,6 +10,7 @@ Public Class GetExamType
 
     Public ReadOnly lstTypes As New ListBox With {.Dock = DockStyle.Fill, .DisplayMember = "description", .ValueMember = "visit_type_id"}
     Public ReadOnly btnOK As New Button With {.Text = "OK", .Dock = DockStyle.Bottom, .DialogResult = DialogResult.OK}
+    Public ReadOnly btnCancel As New Button With {.Text = "Cancel", .Dock = DockStyle.Bottom, .DialogResult = DialogResult.Cancel}
 
     Public Sub New(ByVal VisitType As String)
         Text = "Choose the " & VisitType & " type"
@@ -17,7 +18,9 @@ Public Class GetExamType
         StartPosition = FormStartPosition.CenterScreen
         Controls.Add(lstTypes)
         Controls.Add(btnOK)
+        Controls.Add(btnCancel)
         AcceptButton = btnOK
+        CancelButton = btnCancel
         Dim table As New DataTable
         Dim da As New SqlDataAdapter("select visit_type_id, description from visit_type where visit_type = @visit_type order by visit_type_id", gDBConnection3)
         da.SelectCommand.Parameters.AddWithValue("@visit_type", VisitType)

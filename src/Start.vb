@@ -39,6 +39,10 @@ Public Module Start
         swglobals.LoadSettings(ConfigurationManager.AppSettings)
         swglobals.LoadCurrentPatient(patientId)
         gnCurrentCaseId = caseId
+        ' The case's assigned provider, whom gMakeAssignedProviderTreatingProvider makes treating provider.
+        Dim cmd As New SqlCommand("select provider_id from cases where case_id = @case_id", gDBConnection1)
+        cmd.Parameters.AddWithValue("@case_id", caseId)
+        gnCurrentProviderId = swglobals.intNullToEmpty(cmd.ExecuteScalar())
         swglobals.LoadCaseImages()
         gMdiWindowHandle = New Form With {.IsMdiContainer = True, .Text = "Clinic", .StartPosition = FormStartPosition.Manual, .Bounds = Screen.PrimaryScreen.WorkingArea}
         Return gMdiWindowHandle
