@@ -400,6 +400,10 @@ Partial Public Class Summary
 		Dim cr As C1.Win.C1FlexGrid.Row
 
 		i = 0
+		' Another case may have been listed before: its areas and rows go first.
+		GraphComplaintAreas.Clear()
+		fgGraphComplaintAreas.Rows.Count = 0
+		fgGraphComplaintAreas.Rows.Count = 7
 		'COMPLAINT AREAS
 		nColumn = 0
 		sSQL = "select distinct image_areas_id from patient_complaints where patient_id = " & PatientId.ToString & " and case_id = " & CaseId.ToString

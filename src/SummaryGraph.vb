@@ -114,13 +114,21 @@ Partial Public Class Summary
     End Function
 
     ''' <summary>
-    ''' Prints the chart, landscape, through a preview.
+    ''' Prints the chart, landscape, through a preview: its image, shaped as on the screen, as
+    ''' wide as the margins allow, at 200 dpi (page units are hundredths of an inch).
     ''' </summary>
     Private Sub pbGraphPrint_Click(ByVal sender As Object, ByVal e As EventArgs) Handles pbGraphPrint.Click
         Dim doc As New PrintDocument
         doc.DocumentName = gnCurrentPatientName
         doc.DefaultPageSettings.Landscape = True
-        AddHandler doc.PrintPage, Sub(s As Object, pe As PrintPageEventArgs) C1Chart1.DrawChart(pe.Graphics, pe.MarginBounds)
+        AddHandler doc.PrintPage, Sub(s As Object, pe As PrintPageEventArgs)
+                                      Dim r As Rectangle = pe.MarginBounds
+                                      r.Height = Math.Min(r.Height, r.Width * C1Chart1.Height \ C1Chart1.Width)
+                                      r.Width = Math.Min(r.Width, r.Height * C1Chart1.Width \ C1Chart1.Height)
+                                      Using img As Image = C1Chart1.GetImage(New Size(r.Width * 2, r.Height * 2))
+                                          pe.Graphics.DrawImage(img, r)
+                                      End Using
+                                  End Sub
         Dim prev As New C1.Win.C1Preview.C1PrintPreviewDialog
         prev.Document = doc
         prev.ShowDialog()

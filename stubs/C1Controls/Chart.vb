@@ -234,7 +234,7 @@ Namespace C1.Win.C1Chart
         Inherits ChartPart
         Implements IEnumerable
         Private ReadOnly _items As New List(Of ChartDataSeries)
-        Private Shared ReadOnly Palette As Color() = {Color.DarkBlue, Color.DarkRed, Color.DarkGreen, Color.DarkOrange, Color.Purple, Color.Teal, Color.Brown, Color.DeepPink}
+        Private Shared ReadOnly Palette As Color() = {Color.DarkBlue, Color.DarkRed, Color.DarkGreen, Color.DarkOrange, Color.Purple, Color.Teal, Color.Brown, Color.DeepPink, Color.Olive, Color.SteelBlue, Color.Gray, Color.Crimson}
         Private Shared ReadOnly Shapes As SymbolShapeEnum() = {SymbolShapeEnum.Box, SymbolShapeEnum.Dot, SymbolShapeEnum.Tri, SymbolShapeEnum.Diamond, SymbolShapeEnum.Star, SymbolShapeEnum.Cross, SymbolShapeEnum.Circle}
 
         ' A new series gets the next colour and symbol of a fixed palette.
@@ -375,8 +375,18 @@ Namespace C1.Win.C1Chart
             MyBase.OnPaint(e)
         End Sub
 
-        ' Draws the whole chart into bounds (the screen and printing both use it).
-        Public Sub DrawChart(ByVal g As Graphics, ByVal bounds As Rectangle)
+        ' An image of the chart as it shows, scaled to sz pixels (fonts grow with it).
+        Public Function GetImage(ByVal sz As Size) As Image
+            Dim bmp As New Bitmap(Math.Max(1, sz.Width), Math.Max(1, sz.Height))
+            Using g As Graphics = Graphics.FromImage(bmp)
+                g.ScaleTransform(bmp.Width / CSng(Math.Max(1, Width)), bmp.Height / CSng(Math.Max(1, Height)))
+                DrawChart(g, New Rectangle(0, 0, Width, Height))
+            End Using
+            Return bmp
+        End Function
+
+        ' Draws the whole chart into bounds (the screen and GetImage both use it).
+        Private Sub DrawChart(ByVal g As Graphics, ByVal bounds As Rectangle)
             Dim oldSmoothing As SmoothingMode = g.SmoothingMode
             Dim oldClip As Region = g.Clip
             g.SetClip(bounds)
