@@ -27,17 +27,17 @@ Namespace Global.Melralin.Solutions.chirowrite.patient
     End Class
 
     ''' <summary>
-    ''' The visit dates of a case, marked in bold on a calendar that opens on the latest one.
+    ''' The visit dates of a case, marked in bold on a calendar.
     ''' </summary>
     Public Class PatientCalendar
         Inherits Form
 
-        Public ReadOnly calVisits As New MonthCalendar With {.Dock = DockStyle.Fill, .CalendarDimensions = New Size(3, 2)}
+        ' At 12 points Mono's calendar draws its days (at the 8.25 default it draws none).
+        Public ReadOnly calVisits As New MonthCalendar With {.CalendarDimensions = New Size(3, 2), .Font = New Font("Microsoft Sans Serif", 12)}
 
         Public Sub New(ByVal Owner As Form, ByVal PatientId As Integer, ByVal CaseId As Integer)
             Text = "Visit Dates"
             Controls.Add(calVisits)
-            ClientSize = calVisits.Size
             Dim dates As New List(Of Date)
             Dim cmd As New SqlCommand("select visit_date from visits where patient_id = @patient_id and case_id = @case_id order by visit_date", gDBConnection3)
             cmd.Parameters.AddWithValue("@patient_id", PatientId)
@@ -48,7 +48,12 @@ Namespace Global.Melralin.Solutions.chirowrite.patient
             End While
             dr.Close()
             calVisits.BoldedDates = dates.ToArray
-            If dates.Count > 0 Then calVisits.SetDate(dates(dates.Count - 1))
+            If dates.Count > 0 Then
+                ' Opens on the month of the first visit, the latest one selected.
+                calVisits.SetDate(dates(0))
+                calVisits.SetDate(dates(dates.Count - 1))
+            End If
+            ClientSize = calVisits.Size
         End Sub
     End Class
 

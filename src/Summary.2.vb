@@ -285,7 +285,7 @@ Partial Public Class Summary
             astrFiles = System.IO.Directory.GetFiles(gExistingImagesPath)
 
             For Each sFileName In astrFiles
-                sFile = sFileName.Replace(gExistingImagesPath & "\", "")
+                sFile = IO.Path.GetFileName(sFileName)
                 sFileNameParts = sFile.Split(astrToken)
                 sFileNameParts(0) = sFileNameParts(0).Replace(" ", "")
 
@@ -301,9 +301,9 @@ Partial Public Class Summary
                     My.Computer.FileSystem.CopyFile(sFileName, sTargetImageFolder & "\" & sFile, True)
                     My.Computer.FileSystem.DeleteFile(sFileName)
 
-                    sImageId = sFileNameParts(2)
                     sFileNameParts(2) = sFileNameParts(2).Replace(".png", "")
                     sFileNameParts(2) = sFileNameParts(2).Replace(".jpg", "")
+                    sImageId = sFileNameParts(2)
 
                     If sFileNameParts.Length >= 4 Then
                         sFileNameParts(3) = sFileNameParts(3).Replace(".png", "")
@@ -383,8 +383,8 @@ Partial Public Class Summary
         ' get our custom style (null if none)
         Dim cs As C1.Win.C1FlexGrid.CellStyle = fgImages.GetCellStyle(e.Row, e.Col)
 
-        ' leave cells with the border style alone
-        If cs IsNot Nothing AndAlso cs.Name = "Border" Then
+        ' leave cells without the border style alone
+        If cs Is Nothing OrElse cs.Name <> "Border" Then
             Return
         End If
 

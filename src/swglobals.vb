@@ -282,14 +282,21 @@ Namespace Global.Melralin.Solutions.globals
         End Sub
 
         ''' <summary>
-        ''' Registers the images of the current patient's external folder
-        ''' (gExistingImagesPath\patientId\externalId) that are not in patient_images yet.
+        ''' Imports the current patient's images that the external system leaves in
+        ''' gExistingImagesPath as externalId-yyyymmdd-n.ext: each is moved into the patient's folder
+        ''' gExistingImagesPath\patientId\externalId and registered once, described "yyyy-mm-dd - n".
         ''' </summary>
         Public Sub ImportExternalImages(ByVal ExternalId As String)
+            If ExternalId = "" OrElse ExternalId = "0" OrElse Not Directory.Exists(gExistingImagesPath) Then Exit Sub
             Dim folder As String = gExistingImagesPath & "\" & gnCurrentPatientId.ToString & "\" & ExternalId
-            If ExternalId = "" OrElse ExternalId = "0" OrElse Not Directory.Exists(folder) Then Exit Sub
-            For Each file As String In Directory.GetFiles(folder)
-                RegisterPatientImage(gnCurrentPatientId, folder & "\" & Path.GetFileName(file), Path.GetFileNameWithoutExtension(file), True)
+            Dim name As String
+            Dim parts() As String
+            For Each file As String In Directory.GetFiles(gExistingImagesPath, ExternalId & "-*")
+                name = Path.GetFileName(file)
+                parts = Path.GetFileNameWithoutExtension(name).Substring(ExternalId.Length + 1).Split("-"c)
+                FileIO.FileSystem.MoveFile(file, folder & "\" & name, True)
+                If parts.Length > 1 AndAlso parts(0).Length = 8 Then parts(0) = parts(0).Insert(6, "-").Insert(4, "-") & " - "
+                RegisterPatientImage(gnCurrentPatientId, folder & "\" & name, String.Concat(parts), True)
             Next
         End Sub
 
