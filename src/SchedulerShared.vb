@@ -6,16 +6,14 @@ Imports Melralin.Solutions.swWindowControls
 Namespace Global.Melralin.SchedulerShared
 
     ''' <summary>
-    ''' Shows a report in a print preview that prints. Report 1 is the visit history of a
-    ''' history grid: each visible row with its date cell, then the caption and text of each
-    ''' visible column, under a heading with the patient's name.
+    ''' Shows a report in the print preview window, whose Print button prints it. Report 1 is the
+    ''' visit history of a history grid: each visible row with its date cell, then the caption and
+    ''' text of each visible column, under a heading with the patient's name.
     ''' </summary>
     Public Class ReportViewer
-        Inherits Form
+        Inherits C1.Win.C1Preview.C1PrintPreviewDialog
 
-        Public WithEvents Document As New PrintDocument
-        Public ReadOnly Preview As New PrintPreviewControl With {.Dock = DockStyle.Fill}
-        Public WithEvents btnPrint As New Button With {.Text = "Print", .Dock = DockStyle.Top}
+        Private WithEvents _document As New PrintDocument
         Private ReadOnly _grid As C1.Win.C1FlexGrid.C1FlexGrid
         Private ReadOnly _font As Font
         Private ReadOnly _title As String
@@ -30,53 +28,61 @@ Namespace Global.Melralin.SchedulerShared
             Dim dr As SqlDataReader = cmd.ExecuteReader()
             If dr.Read Then _title = swglobals.sNullToEmpty(dr(0)) & " " & swglobals.sNullToEmpty(dr(1)) & " - " & swglobals.sNullToEmpty(dr(2))
             dr.Close()
+            _document.DocumentName = _title
+            Document = _document
             Text = "Visit History: " & _title
-            Size = New Size(900, 700)
-            Document.DocumentName = _title
-            Controls.Add(Preview)
-            Controls.Add(btnPrint)
         End Sub
 
-        Private Sub ReportViewer_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
-            Preview.Document = Document
-        End Sub
-
-        Private Sub btnPrint_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnPrint.Click
-            Document.Print()
-        End Sub
-
-        Private Sub Document_BeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs) Handles Document.BeginPrint
+        Private Sub Document_BeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs) Handles _document.BeginPrint
             _row = _grid.Rows.Fixed
         End Sub
 
+        Private Sub Document_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles _document.PrintPage
+            If _document.PrintController.IsPreview Then
+                e.HasMorePages = DrawPage(e.Graphics, e.MarginBounds)
+                Exit Sub
+            End If
+            ' Mono's libgdiplus misplaces text drawn on printer pages, so the page is drawn on a
+            ' 200 dpi bitmap (whose units are also hundredths of an inch) and printed whole.
+            Using bmp As New Bitmap(e.PageBounds.Width * 2, e.PageBounds.Height * 2)
+                bmp.SetResolution(100, 100)
+                Using g As Graphics = Graphics.FromImage(bmp)
+                    g.Clear(Color.White)
+                    g.ScaleTransform(2, 2)
+                    e.HasMorePages = DrawPage(g, e.MarginBounds)
+                End Using
+                e.Graphics.DrawImage(bmp, New Rectangle(0, 0, e.PageBounds.Width, e.PageBounds.Height))
+            End Using
+        End Sub
+
         ''' <summary>
-        ''' Draws the rows that fit on the page, each as a block: the date cell, then each
-        ''' visible column's caption and text, and a line under it.
+        ''' Draws the title and the rows that fit in the area, each as a block: the date cell, then
+        ''' each visible column's caption and text, and a line under it. True when rows are left.
         ''' </summary>
-        Private Sub Document_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles Document.PrintPage
-            Dim area As Rectangle = e.MarginBounds
+        Private Function DrawPage(ByVal g As Graphics, ByVal area As Rectangle) As Boolean
             Dim y As Integer = area.Top
             Dim cell As New RTFCell With {.Font = _font, .WordWrap = True}
             Using bold As New Font(_font, FontStyle.Bold)
-                e.Graphics.DrawString(_title, bold, Brushes.Black, area.Left, y)
-                y += CInt(bold.GetHeight(e.Graphics)) * 2
+                g.DrawString(_title, bold, Brushes.Black, area.Left, y)
+                y += CInt(bold.GetHeight(g)) * 2
                 While _row < _grid.Rows.Count
                     If _grid.Rows(_row).Visible Then
-                        Dim height As Integer = RowHeight(e.Graphics, cell, _row, area.Width)
-                        If y + height > area.Bottom AndAlso y > area.Top + 50 Then
-                            e.HasMorePages = True
-                            Exit Sub
-                        End If
-                        y += DrawRow(e.Graphics, cell, bold, _row, New Rectangle(area.Left, y, area.Width, area.Bottom - y))
+                        Dim height As Integer = RowHeight(cell, _row, area.Width)
+                        If y + height > area.Bottom AndAlso y > area.Top + 50 Then Return True
+                        y += DrawRow(g, cell, bold, _row, New Rectangle(area.Left, y, area.Width, area.Bottom - y))
                     End If
                     _row += 1
                 End While
             End Using
-        End Sub
+            Return False
+        End Function
 
-        Private Function RowHeight(ByVal g As Graphics, ByVal cell As RTFCell, ByVal row As Integer, ByVal width As Integer) As Integer
-            Using bmp As New Bitmap(1, 1), scratch As Graphics = Graphics.FromImage(bmp), bold As New Font(_font, FontStyle.Bold)
-                Return DrawRow(scratch, cell, bold, row, New Rectangle(0, 0, width, 100000))
+        Private Function RowHeight(ByVal cell As RTFCell, ByVal row As Integer, ByVal width As Integer) As Integer
+            Using bmp As New Bitmap(1, 1), bold As New Font(_font, FontStyle.Bold)
+                bmp.SetResolution(100, 100)
+                Using scratch As Graphics = Graphics.FromImage(bmp)
+                    Return DrawRow(scratch, cell, bold, row, New Rectangle(0, 0, width, 100000))
+                End Using
             End Using
         End Function
 

@@ -165,7 +165,9 @@ Partial Public Class Summary
         'Clear out the history info
         fgHistory.Rows.RemoveRange(1, fgHistory.Rows.Count - 1)
         Me.C1Chart1.Reset()
-        ' Clearing these flags makes each lazily loaded section reload for the new visit.
+        ' Clearing these flags makes each lazily loaded section reload for the new visit; the
+        ' dates that section sets only when the case has them are cleared with them.
+        lblPlanDate.Text = "" : lblXrayDate.Text = ""
         _loadedVisitHistory = False
         _loadedTrends = False
         _loadedSummary2Dates = False
@@ -175,9 +177,11 @@ Partial Public Class Summary
         myDataset = New DataSet
         ClearBinds(Me)
 
-        ' Fresh Ink objects drop the strokes of the previous visit.
+        ' Fresh Ink objects drop the strokes of the previous visit, and the live picture replaces
+        ' their flattened image until LoadComplete flattens the new case's strokes.
         inkForm = New Ink
         inkForm2 = New Ink
+        picMain.Visible = False : ipMain.Visible = True
 
         ' count(*) always returns a row, so the Else below only guards a failed read.
         sSQL = "select count(*) from patient_complaints where patient_id = " & PatientId.ToString & " and case_id = " & iCaseId.ToString & " and visit_id = " & VisitId.ToString
@@ -196,8 +200,9 @@ Partial Public Class Summary
         dr.Close()
 
         ' The form load runs last, so it rebuilds against the new VisitId and the reset flags and
-        ' data set.
+        ' data set; then the tab on show reloads, the others when they are chosen.
         Me.swfrmStandard_Load(sender, e)
+        SwTabControl1_SelectedIndexChanged(sender, e)
     End Sub
 
 

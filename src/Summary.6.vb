@@ -291,11 +291,11 @@ Partial Public Class Summary
         Dim dr As SqlClient.SqlDataReader
 
         ' SOAPBinds and SOAPDescription are appended together, so index i in one list matches
-        ' index i in the other. Neither list is cleared first, so a second call adds duplicate
-        ' entries.
+        ' index i in the other. Both are emptied first, as every load of the screen calls this.
         Dim sql As String = "select bind_column, bind_description " & _
         "from report_bind where bind_table = 'SOAP' and bind_column not in ('ObjectivePlan','Plan_goals','Plan_Comments','ExacerbationText','NewConditionText','OtherText','overall_pain','overall_health','Subjective_Comments')"
 
+        SOAPBinds.Clear() : SOAPDescription.Clear()
         dr = dbHelper.ExecuteReader(gDBConnection1, CommandType.Text, sql)
         Do While dr.Read
             SOAPBinds.Add(sNullToEmpty(dr("bind_column")))

@@ -311,6 +311,7 @@ Partial Public Class Summary
 
         ' Row 0 is the header and is kept. Row i + 1 below holds list entry i.
         fgComplaints.Rows.RemoveRange(1, fgComplaints.Rows.Count - 1)
+        _Complaints.Clear()
         aryList = PatientComplaintsPopulate(PatientId, CaseId, VisitId)
 
         For i = 0 To aryList.Count - 1
@@ -346,8 +347,7 @@ Partial Public Class Summary
                 End If
             End If
 
-            ' _Complaints is only appended to here, so it lines up with the grid rows only if
-            ' it was empty when this method started.
+            ' _Complaints is emptied with the grid above, so it lines up with the grid rows.
             _Complaints.Add(cmPointer.ComplaintArea)
             fgComplaints(i + 1, 1) = (i + 1).ToString & ". " & cmPointer.ComplaintArea & vbCrLf & cmPointer.FullText
         Next

@@ -60,6 +60,26 @@ Namespace Global.Melralin.Solutions.swWindowControls
         Inherits RichTextBox
 
         ''' <summary>
+        ''' Mono's text layout notes in a shared table the fonts it finds kerning, and adds a font
+        ''' a second time (throwing) when a line's first run changes while it is measured, as after
+        ''' loading RTF into a hidden box; the table is made to take a font it already holds.
+        ''' </summary>
+        Shared Sub New()
+            Dim table As Reflection.FieldInfo = GetType(TextBoxBase).Assembly.GetType("System.Windows.Forms.Line")?.GetField("kerning_fonts", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+            If table IsNot Nothing Then table.SetValue(Nothing, New FontTable(CType(table.GetValue(Nothing), Hashtable)))
+        End Sub
+
+        Private Class FontTable
+            Inherits Hashtable
+            Public Sub New(ByVal fonts As Hashtable)
+                MyBase.New(fonts)
+            End Sub
+            Public Overrides Sub Add(ByVal key As Object, ByVal value As Object)
+                Me(key) = value
+            End Sub
+        End Class
+
+        ''' <summary>
         ''' Setting Nothing empties the box, as it does on Windows (Mono's RichTextBox throws).
         ''' </summary>
         Public Shadows Property Rtf As String
