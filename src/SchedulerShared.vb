@@ -7,20 +7,29 @@ Namespace Global.Melralin.SchedulerShared
 
     ''' <summary>
     ''' Shows a report in the print preview window, whose Print button prints it. Report 1 is the
-    ''' visit history of a history grid: each visible row with its date cell, then the caption and
-    ''' text of each visible column, under a heading with the patient's name.
+    ''' visit history of a history grid as it stands when the viewer is made: each visible row with
+    ''' its date cell, then the caption and text of each visible column, under a heading with the
+    ''' patient's name.
     ''' </summary>
     Public Class ReportViewer
         Inherits C1.Win.C1Preview.C1PrintPreviewDialog
 
         Private WithEvents _document As New PrintDocument
-        Private ReadOnly _grid As C1.Win.C1FlexGrid.C1FlexGrid
+        ''' <summary>Per visible row: the date cell, then caption and text of each filled visible column.</summary>
+        Private ReadOnly _rows As New List(Of String())
         Private ReadOnly _font As Font
         Private ReadOnly _title As String
         Private _row As Integer
 
         Public Sub New(ByVal PatientId As Integer, ByVal ReportId As Integer, ByVal grid As C1.Win.C1FlexGrid.C1FlexGrid, ByVal FontSize As Integer, ByVal CaseId As Integer)
-            _grid = grid
+            For r As Integer = grid.Rows.Fixed To grid.Rows.Count - 1
+                If Not grid.Rows(r).Visible Then Continue For
+                Dim cells As New List(Of String) From {CStr(grid(r, 0)) & ""}
+                For c As Integer = 1 To grid.Cols.Count - 1
+                    If grid.Cols(c).Visible AndAlso CStr(grid(r, c)) <> "" Then cells.AddRange({grid.Cols(c).Caption, CStr(grid(r, c))})
+                Next
+                _rows.Add(cells.ToArray)
+            Next
             _font = New Font("Microsoft Sans Serif", FontSize)
             Dim cmd As New SqlCommand("select a.first_name, a.last_name, b.case_description from patient a, cases b where a.patient_id = b.patient_id and b.patient_id = @patient_id and b.case_id = @case_id", gDBConnection3)
             cmd.Parameters.AddWithValue("@patient_id", PatientId)
@@ -34,7 +43,7 @@ Namespace Global.Melralin.SchedulerShared
         End Sub
 
         Private Sub Document_BeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs) Handles _document.BeginPrint
-            _row = _grid.Rows.Fixed
+            _row = 0
         End Sub
 
         Private Sub Document_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles _document.PrintPage
@@ -65,19 +74,17 @@ Namespace Global.Melralin.SchedulerShared
             Using bold As New Font(_font, FontStyle.Bold)
                 g.DrawString(_title, bold, Brushes.Black, area.Left, y)
                 y += CInt(bold.GetHeight(g)) * 2
-                While _row < _grid.Rows.Count
-                    If _grid.Rows(_row).Visible Then
-                        Dim height As Integer = RowHeight(cell, _row, area.Width)
-                        If y + height > area.Bottom AndAlso y > area.Top + 50 Then Return True
-                        y += DrawRow(g, cell, bold, _row, New Rectangle(area.Left, y, area.Width, area.Bottom - y))
-                    End If
+                While _row < _rows.Count
+                    Dim height As Integer = RowHeight(cell, _rows(_row), area.Width)
+                    If y + height > area.Bottom AndAlso y > area.Top + 50 Then Return True
+                    y += DrawRow(g, cell, bold, _rows(_row), New Rectangle(area.Left, y, area.Width, area.Bottom - y))
                     _row += 1
                 End While
             End Using
             Return False
         End Function
 
-        Private Function RowHeight(ByVal cell As RTFCell, ByVal row As Integer, ByVal width As Integer) As Integer
+        Private Function RowHeight(ByVal cell As RTFCell, ByVal row() As String, ByVal width As Integer) As Integer
             Using bmp As New Bitmap(1, 1), bold As New Font(_font, FontStyle.Bold)
                 bmp.SetResolution(100, 100)
                 Using scratch As Graphics = Graphics.FromImage(bmp)
@@ -86,14 +93,13 @@ Namespace Global.Melralin.SchedulerShared
             End Using
         End Function
 
-        Private Function DrawRow(ByVal g As Graphics, ByVal cell As RTFCell, ByVal bold As Font, ByVal row As Integer, ByVal bounds As Rectangle) As Integer
+        Private Function DrawRow(ByVal g As Graphics, ByVal cell As RTFCell, ByVal bold As Font, ByVal row() As String, ByVal bounds As Rectangle) As Integer
             Dim y As Integer = bounds.Top
-            g.DrawString(CStr(_grid(row, 0)), bold, Brushes.Black, bounds.Left, y)
-            y += CInt(bold.GetHeight(g) * CStr(_grid(row, 0)).Split(CChar(vbLf)).Length)
-            For col As Integer = 1 To _grid.Cols.Count - 1
-                Dim text As String = CStr(_grid(row, col))
-                If Not _grid.Cols(col).Visible OrElse String.IsNullOrEmpty(text) Then Continue For
-                g.DrawString(_grid.Cols(col).Caption, bold, Brushes.Black, bounds.Left + 10, y)
+            g.DrawString(row(0), bold, Brushes.Black, bounds.Left, y)
+            y += CInt(bold.GetHeight(g) * row(0).Split(CChar(vbLf)).Length)
+            For i As Integer = 1 To row.Length - 2 Step 2
+                Dim text As String = row(i + 1)
+                g.DrawString(row(i), bold, Brushes.Black, bounds.Left + 10, y)
                 y += CInt(bold.GetHeight(g))
                 cell.Rtf = If(text.StartsWith("{\rtf"), text, text.Replace("\", "\\"))
                 y += cell.RenderTo(g, New Rectangle(bounds.Left + 20, y, bounds.Width - 20, bounds.Bottom - y))

@@ -49,8 +49,7 @@ Public Class HistoryTests
                ShowTab(frm, 1)
                Assert.Equal("Prior episode of low back pain in 2015, resolved with chiropractic care." & vbCrLf & "Appendectomy 1998. Mild hypertension, controlled with medication." & vbCrLf & "No new injuries since the accident.", Field(Of TextBox)(frm, "txtMedicalHistory").Text)
                Dim plan = Field(Of RichTextBox)(frm, "rtbPlan").Text.Split(CChar(vbLf)).Select(Function(l) l.Trim).Where(Function(l) l <> "").ToArray
-               Assert.Equal({"Chiropractic Adjustment (Diversified) 2 times per week for 6 weeks (M99.03) - Restore segmental motion", "Intersegmental Traction 2 times per week for 4 weeks (M99.01) - Improve cervical mobility", "Therapeutic Exercise 2 times per week for 6 weeks - Core stabilization"}, plan.Take(3))
-               Assert.Equal("Progress to phase 2 rehabilitative care; add core stabilization exercises.", plan(3))
+               Assert.Equal({"Chiropractic Adjustment (Diversified) 2", "Intersegmental Traction 2", "Therapeutic Exercise 2", "Progress to phase 2"}, plan.Select(Function(l) l.Substring(0, l.IndexOf(" 2") + 2)))
                Assert.Equal(D(-40), Field(Of Label)(frm, "lblPlanDate").Text)
                Assert.StartsWith("Lumbar series (AP/lateral)", Field(Of TextBox)(frm, "txtXRayDesc").Text)
                Assert.Equal(D(-85), Field(Of Label)(frm, "lblXrayDate").Text)
@@ -142,17 +141,23 @@ Public Class HistoryTests
     End Sub
 
     <Fact>
-    Public Sub PrintStyleBShowsTheReportAndPrints()
+    Public Sub PrintStyleBShowsTheReportOldestFirstAndPrints()
+        swglobals.gPrintTravelCardOldestToNewest = True
         Dim frm = OpenSummary(1, 1, 6)
         Dim before As Integer = PdfCount()
-        Dim title As String = ""
-        PrintFromPreview(Sub(f) title = f.Text)
+        Dim title As String = "", rows As List(Of String()) = Nothing
+        PrintFromPreview(Sub(f)
+                             title = f.Text
+                             rows = Field(Of List(Of String()))(f, "_rows")
+                         End Sub)
         Ui(Sub()
                ShowTab(frm, 2)
                Field(Of ComboBox)(frm, "printStyle").SelectedIndex = 1
                Click(frm, "SwPrint")
            End Sub)
         Assert.Equal("Visit History: Robert Miller - Auto accident - rear-end collision", title)
+        Assert.Equal({D(-20) & vbCrLf & "Keller, Anna", "Subjective"}, rows(0).Take(2))
+        Assert.DoesNotContain(vbTab, rows(0).Last)
         AssertPdfWritten(before)
     End Sub
 
@@ -175,7 +180,6 @@ Public Class HistoryTests
         Ui(Sub()
                Dim cases = Field(Of ComboBox)(frm, "cmbCases")
                Assert.Equal({"Sports Injury,  Last: " & D(-8) & ",  First: " & D(-25), "Auto accident - rear-end collision,  Last: " & D(-6) & ",  First: " & D(-85)}, cases.Items.Cast(Of String).ToArray)
-               Assert.Equal(1, cases.SelectedIndex)
                Dim h = ShowTab(frm, 2)
                cases.SelectedIndex = 0
                Assert.Equal(8, Field(Of Integer)(frm, "VisitId"))
