@@ -406,7 +406,6 @@ Partial Public Class Summary
 		fgGraphComplaintAreas.Rows.Count = 7
 		'COMPLAINT AREAS
 		nColumn = 0
-		GraphComplaintAreas.Clear()
 		sSQL = "select distinct image_areas_id from patient_complaints where patient_id = " & PatientId.ToString & " and case_id = " & CaseId.ToString
 		drData = dbHelper.ExecuteReader(swglobals.gDBConnection1, CommandType.Text, sSQL)
 		Do While drData.Read
