@@ -18,6 +18,7 @@ lpstat -p PDF >/dev/null 2>&1 || { lpadmin -p PDF -v cups-pdf:/ -m lsb/usr/cups-
 
 if ! (exec 3<>/dev/tcp/127.0.0.1/14330) 2>/dev/null; then
   dotnet build -nologo -v q stubs/SqlServer/SqlServer.vbproj >/dev/null
+  rm -f /tmp/sqlserver-standin.log
   nohup dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll > /tmp/sqlserver-standin.log 2>&1 &
   for i in $(seq 60); do grep -q listening /tmp/sqlserver-standin.log && break; sleep 0.5; done
 fi
