@@ -3,7 +3,7 @@
 # the clinic databases, the SQL Server stand-in (stubs/SqlServer) and the CUPS PDF printer.
 set -e
 cd "$(dirname "${BASH_SOURCE[0]}")"
-export MONO_IOMAP=all
+export MONO_IOMAP=all FONTCONFIG_FILE="$PWD/fonts.conf"
 pg_ctlcluster 15 main start 2>/dev/null || true
 as_postgres() { su postgres -c "psql -tAc \"$1\""; }
 as_postgres "select 1 from pg_roles where rolname = 'clinic'" | grep -q 1 ||

@@ -32,8 +32,7 @@ Namespace Global.Melralin.Solutions.chirowrite.patient
     Public Class PatientCalendar
         Inherits Form
 
-        ' At 12 points Mono's calendar draws its days (at the 8.25 default it draws none).
-        Public ReadOnly calVisits As New MonthCalendar With {.CalendarDimensions = New Size(3, 2), .Font = New Font("Microsoft Sans Serif", 12)}
+        Public ReadOnly calVisits As New MonthCalendar With {.CalendarDimensions = New Size(3, 2)}
 
         Public Sub New(ByVal Owner As Form, ByVal PatientId As Integer, ByVal CaseId As Integer)
             Text = "Visit Dates"

@@ -90,6 +90,16 @@ Namespace Global.Melralin.Solutions.swWindowControls
                 If value Is Nothing Then Text = "" Else MyBase.Rtf = value
             End Set
         End Property
+
+        ''' <summary>
+        ''' Mono's box drops the formatting of RTF set before it was first shown when it makes its
+        ''' window; the box's RTF is taken before and set again after.
+        ''' </summary>
+        Protected Overrides Sub CreateHandle()
+            Dim kept As String = If(TextLength > 0, MyBase.Rtf, Nothing)
+            MyBase.CreateHandle()
+            If kept IsNot Nothing Then MyBase.Rtf = kept
+        End Sub
         Public Property ZColumnName As String
         Public Property ZTableName As String
         Public Property ZIsKey As Boolean

@@ -114,6 +114,16 @@ Namespace Global.Melralin.Solutions.swfrmStandard
             Next
         End Sub
 
+        ''' <summary>
+        ''' Mono draws the title bar of a window inside the main window itself and keeps showing
+        ''' the old title when the text changes; its frame is drawn again (no such type on Windows).
+        ''' </summary>
+        Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
+            MyBase.OnTextChanged(e)
+            Dim xplat As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUI")
+            If IsMdiChild AndAlso IsHandleCreated AndAlso xplat IsNot Nothing Then xplat.GetMethod("InvalidateNC", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).Invoke(Nothing, New Object() {Handle})
+        End Sub
+
         Private Sub swButtonClose_Click(ByVal sender As Object, ByVal e As EventArgs) Handles swButtonClose.Click
             Close()
         End Sub

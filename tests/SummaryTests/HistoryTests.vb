@@ -175,6 +175,19 @@ Public Class HistoryTests
     End Sub
 
     <Fact>
+    Public Sub PlanTreatmentsAreBoldOnFirstShowingSummary2()
+        Dim frm = OpenSummary(1, 1, 6)
+        Ui(Sub() ShowTab(frm, 1))
+        Ui(Sub()
+               Dim plan = Field(Of RichTextBox)(frm, "rtbPlan")
+               plan.Select(0, 10)
+               Assert.True(plan.SelectionFont.Bold)
+               plan.Select(plan.Text.IndexOf("Progress"), 8)
+               Assert.False(plan.SelectionFont.Bold)
+           End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ChoosingAnotherCaseReloadsTheScreenForItsLatestVisit()
         Dim frm = OpenSummary(1, 1, 6)
         Ui(Sub()
@@ -190,6 +203,29 @@ Public Class HistoryTests
                ShowTab(frm, 1)
                Assert.Equal({"", ""}, {Field(Of TextBox)(frm, "txtXRayDesc").Text, Field(Of Label)(frm, "lblXrayDate").Text})
            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TitleBarShowsTheNextAppointmentOfTheChosenCase()
+        Dim frm = OpenSummary(1, 1, 6)
+        Dim titleBar = Function()
+                           Dim bar As New Rectangle(frm.Parent.PointToScreen(frm.Location), New Size(frm.Width, 20))
+                           Dim bmp As New Bitmap(bar.Width, bar.Height)
+                           Using g As Graphics = Graphics.FromImage(bmp)
+                               g.CopyFromScreen(bar.Location, Point.Empty, bar.Size)
+                           End Using
+                           Return bmp
+                       End Function
+        Dim before As Bitmap = Ui(Function() titleBar())
+        Ui(Sub()
+               Field(Of ComboBox)(frm, "cmbCases").SelectedIndex = 0
+               Assert.StartsWith("Patient Travel Card (Next Appointment: " & Today.AddDays(5).ToString("MM/dd/yy"), frm.Text)
+           End Sub)
+        Dim after As Bitmap = Ui(Function()
+                                     Application.DoEvents()
+                                     Return titleBar()
+                                 End Function)
+        Assert.Contains(True, Enumerable.Range(0, before.Width).Select(Function(x) before.GetPixel(x, 10) <> after.GetPixel(x, 10)))
     End Sub
 
     <Fact>

@@ -70,6 +70,17 @@ Public Class Summary1Tests
     End Sub
 
     <Fact>
+    Public Sub CountAndHeadingsFitTheirLabelsInTheScreensFont()
+        Dim frm = OpenSummary(1, 2, 8)
+        Ui(Sub()
+               For Each name In {"txtVisitCount", "SwLabel3", "SwLabel4"}
+                   Dim l = Field(Of Label)(frm, name)
+                   Assert.True(TextRenderer.MeasureText(l.Text, l.Font).Width <= l.Width, l.Text & " is cut")
+               Next
+           End Sub)
+    End Sub
+
+    <Fact>
     Public Sub PictureIsTheCaseTypePictureWithTheInkOverIt()
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "casetype1.bmp")
         Using b As New Bitmap(300, 400)
