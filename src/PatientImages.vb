@@ -31,7 +31,9 @@ Namespace Global.Melralin.Solutions.chirowrite.patient
         Public Sub New(ByVal PatientId As Integer, ByVal ImageId As String, ByVal Image As Image, ByVal NarrativePath As String, ByVal VisitId As Integer)
             Text = "Image " & ImageId & If(NarrativePath <> "", " (" & NarrativePath & ")", "")
             Size = New Size(700, 600)
-            picImage.Image = Image
+            ' Its own 32-bit copy: the Travel Card disposes its thumbnails when it closes, and Mono
+            ' draws nothing in a picture box that a 24-bit image covers whole.
+            picImage.Image = New Bitmap(Image)
             Controls.Add(picImage)
         End Sub
     End Class

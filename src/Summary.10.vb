@@ -205,7 +205,7 @@ Partial Public Class Summary
 				If MessageBox.Show("Would you like to open the associated narrative?", "Validation?", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
 					' A narrative file path takes priority over the visit's xray_desc.
 					If arr(4) = "" = False Then
-						System.Diagnostics.Process.Start(arr(4))
+						swglobals.OpenWithDefaultProgram(arr(4))
 					ElseIf CType(arr(5), Integer) > 0 Then
 						sVisitDesc = ""
 						lSql += " select xray_desc from visits where visit_id=" & arr(5)
@@ -223,7 +223,7 @@ Partial Public Class Summary
 			End If
 			' With use_default_program "Y" the file always opens in its default program, whether
 			' or not a narrative was shown.
-			System.Diagnostics.Process.Start(arr(3))
+			swglobals.OpenWithDefaultProgram(arr(3))
 		Else
 			If cIm Is Nothing = False Then
 				' display programed images
@@ -235,7 +235,7 @@ Partial Public Class Summary
 				If arr(4) = "" = False Or CType(arr(5), Integer) > 0 Then
 					If MessageBox.Show("Would you like to open the associated narrative?", "Validation?", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
 						If arr(4) = "" = False Then
-							System.Diagnostics.Process.Start(arr(4))
+							swglobals.OpenWithDefaultProgram(arr(4))
 						ElseIf CType(arr(5), Integer) > 0 Then
 							sVisitDesc = ""
 							lSql += " select xray_desc from visits where visit_id=" & arr(5)
@@ -251,7 +251,7 @@ Partial Public Class Summary
 						End If
 					End If
 				End If
-				System.Diagnostics.Process.Start(arr(0))
+				swglobals.OpenWithDefaultProgram(arr(0))
 			End If
 		End If
 	End Sub
@@ -323,7 +323,7 @@ Partial Public Class Summary
 						Else
 							fgImages.Item(_row.Index, _col.Index) = swglobals.sNullToEmpty(dr.Item("type_desc")) & vbCrLf & CType(dr.Item(1), Date).ToShortDateString
 							' For files not shown as thumbnails, field 0 becomes the file path,
-							' which the click handler passes to Process.Start.
+							' which the click handler opens in its default program.
 							_col.UserData = sPath & "~" & swglobals.sNullToEmpty(dr.Item("description")) & "~" & swglobals.sNullToEmpty(dr.Item("use_default_program")) & "~" & swglobals.sNullToEmpty(dr.Item("image_path")) & "~" & swglobals.sNullToEmpty(dr.Item("narrative_path")) & "~" & swglobals.intNullToEmpty(dr.Item("visit_id")).ToString
 						End If
 					Else

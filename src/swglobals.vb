@@ -119,7 +119,8 @@ Namespace Global.Melralin.Solutions.globals
 
         ''' <summary>
         ''' Reads the picture of each case type, in the order the case type combo lists them; a
-        ''' missing file gives the blank default picture.
+        ''' missing file gives the blank default picture. Pictures are kept as 32-bit bitmaps: Mono
+        ''' draws nothing in a control that a 24-bit image covers whole.
         ''' </summary>
         Public Sub LoadCaseImages()
             gCaseImages.Clear()
@@ -128,8 +129,8 @@ Namespace Global.Melralin.Solutions.globals
             While dr.Read
                 sPath = sNullToEmpty(dr("picture_path"))
                 If sPath <> "" AndAlso File.Exists(sPath) Then
-                    Using fs As New FileStream(sPath, FileMode.Open, FileAccess.Read)
-                        gCaseImages.Add(Image.FromStream(fs))
+                    Using fs As New FileStream(sPath, FileMode.Open, FileAccess.Read), picture As Image = Image.FromStream(fs)
+                        gCaseImages.Add(New Bitmap(picture))
                     End Using
                 Else
                     gCaseImages.Add(New Bitmap(300, 400))
@@ -304,8 +305,21 @@ Namespace Global.Melralin.Solutions.globals
             File.AppendAllText(gErrorLogFile, Now.ToString("u") & " " & message & Environment.NewLine)
         End Sub
 
+        ''' <summary>
+        ''' Opens a file in the desktop's default program, as the shell does on Windows: the path,
+        ''' its backslashes made slashes, goes to xdg-open (Mono's Process.Start refuses data files).
+        ''' </summary>
+        Public Sub OpenWithDefaultProgram(ByVal FilePath As String)
+            Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("xdg-open", ControlChars.Quote & FilePath.Replace("\", "/") & ControlChars.Quote) With {.UseShellExecute = False})
+        End Sub
+
+        ''' <summary>
+        ''' Balloon tips, shown also while the main window has the focus (Mono shows the tips of a
+        ''' window inside the main window only when ShowAlways is set).
+        ''' </summary>
         Public Sub SetBalloonStyle(ByVal tip As ToolTip)
             tip.IsBalloon = True
+            tip.ShowAlways = True
         End Sub
 
     End Module

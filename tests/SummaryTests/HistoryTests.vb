@@ -209,7 +209,7 @@ Public Class HistoryTests
     Public Sub TitleBarShowsTheNextAppointmentOfTheChosenCase()
         Dim frm = OpenSummary(1, 1, 6)
         Dim titleBar = Function()
-                           Dim bar As New Rectangle(frm.Parent.PointToScreen(frm.Location), New Size(frm.Width, 20))
+                           Dim bar As Rectangle = Rectangle.Intersect(New Rectangle(frm.Parent.PointToScreen(frm.Location), New Size(frm.Width, 20)), Windows.Forms.Screen.PrimaryScreen.Bounds)
                            Dim bmp As New Bitmap(bar.Width, bar.Height)
                            Using g As Graphics = Graphics.FromImage(bmp)
                                g.CopyFromScreen(bar.Location, Point.Empty, bar.Size)

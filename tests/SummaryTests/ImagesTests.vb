@@ -24,19 +24,19 @@ Public Class ImagesTests
 
     Private Sub SaveFile(ByVal name As String, ByVal format As ImageFormat)
         Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(_dir, name)))
-        If format Is Nothing Then File.WriteAllText(Path.Combine(_dir, name), "#!/bin/sh" & vbLf & "echo opened > '" & Path.Combine(_dir, "opened") & "'" & vbLf) : Return
+        If format Is Nothing Then File.WriteAllText(Path.Combine(_dir, name), "%PDF-1.4" & vbLf) : Return
         Using b As New Bitmap(40, 30)
             b.Save(Path.Combine(_dir, name), format)
         End Using
     End Sub
 
     ''' <summary>Images 1 (bmp of visit 1), 2 (jpg) and 3 (pdf) made; 5 added, missing.</summary>
-    Private Function OpenWithImages() As C1FlexGrid
+    Private Function OpenWithImages(Optional ByVal moreSql As String = "") As C1FlexGrid
         swglobals.gDisplayImagesOnSummary = True
         SaveFile("xray.bmp", ImageFormat.Bmp)
         SaveFile("posture.jpg", ImageFormat.Jpeg)
         SaveFile("report.pdf", Nothing)
-        Scalar("update patient_images set narrative_path = null, image_path = '" & Win("xray.bmp") & "' where image_id = 1; update patient_images set narrative_path = null, image_path = '" & Win("posture.jpg") & "' where image_id = 2; update patient_images set image_path = '" & Win("report.pdf") & "' where image_id = 3; update patient_images set patient_id = 1, sequence_no = 5 where image_id = 5")
+        Scalar("update patient_images set narrative_path = null, image_path = '" & Win("xray.bmp") & "' where image_id = 1; update patient_images set narrative_path = null, image_path = '" & Win("posture.jpg") & "' where image_id = 2; update patient_images set image_path = '" & Win("report.pdf") & "' where image_id = 3; update patient_images set patient_id = 1, sequence_no = 5 where image_id = 5; " & moreSql)
         Return Field(Of C1FlexGrid)(OpenSummary(1, 1, 6), "fgImages")
     End Function
 
@@ -61,8 +61,23 @@ Public Class ImagesTests
                    Assert.NotEqual(Color.Green.ToArgb, bmp.GetPixel(grid.Cols(0).Width + 1, 1).ToArgb)
                End Using
            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HoveringAThumbnailShowsItsDescriptionWithTheFocusOnTheMainWindow()
+        Dim grid = OpenWithImages()
+        Ui(Sub()
+               swglobals.gMdiWindowHandle.Activate()
+               CallPrivate(grid, "OnMouseEnter", EventArgs.Empty)
+           End Sub)
         Hover(grid, 0)
-        Assert.Equal("Lumbar X-Ray AP/Lateral", Ui(Function() Field(Of ToolTip)(grid.FindForm, "ToolTip1").GetToolTip(grid)))
+        For i As Integer = 1 To 10
+            Threading.Thread.Sleep(50)
+            Ui(Sub() Application.DoEvents())
+        Next
+        ' Mono's own window of the tip.
+        Dim tip = Ui(Function() CType(GetType(ToolTip).GetField("tooltip_window", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Field(Of ToolTip)(grid.FindForm, "ToolTip1")), Control))
+        Assert.Equal("True Lumbar X-Ray AP/Lateral", Ui(Function() tip.Visible & " " & tip.Text))
     End Sub
 
     <Fact>
@@ -73,23 +88,51 @@ Public Class ImagesTests
         Dim viewer = OpenForms(Of PatientImagesMockup).Single
         Assert.Equal(New Size(40, 30), Ui(Function() viewer.picImage.Image.Size))
         Assert.Equal("Image 2", viewer.Text)
+        ' The viewer keeps its picture when the Travel Card closes and disposes its thumbnails.
+        Ui(Sub() grid.FindForm.Close())
+        Assert.Equal(New Size(40, 30), Ui(Function()
+                                               viewer.Refresh()
+                                               Return viewer.picImage.Image.Size
+                                           End Function))
+    End Sub
+
+    ''' <summary>
+    ''' Makes a program of the test's own the desktop's default one for PDF, PNG and text files: it
+    ''' notes each file it is given in the file "opened".
+    ''' </summary>
+    Private Sub RegisterOpener()
+        Dim opener As String = Path.Combine(_dir, "opener")
+        File.WriteAllText(opener, "#!/bin/sh" & vbLf & "echo ""$1"" >> '" & Path.Combine(_dir, "opened") & "'" & vbLf)
+        Process.Start("chmod", "+x " & opener).WaitForExit()
+        Directory.CreateDirectory(Path.Combine(_dir, "xdg", "applications"))
+        File.WriteAllText(Path.Combine(_dir, "xdg", "applications", "opener.desktop"), "[Desktop Entry]" & vbLf & "Type=Application" & vbLf & "Name=Opener" & vbLf & "Exec=" & opener & " %f" & vbLf)
+        File.WriteAllText(Path.Combine(_dir, "xdg", "mimeapps.list"), "[Default Applications]" & vbLf & "application/pdf=opener.desktop" & vbLf & "image/png=opener.desktop" & vbLf & "text/plain=opener.desktop" & vbLf)
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(_dir, "xdg"))
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(_dir, "xdg"))
     End Sub
 
     <Fact>
-    Public Sub DefaultProgramFileOffersTheVisitNarrativeAndStartsTheFile()
+    Public Sub FilesForTheDefaultProgramGoToItAndTheProgramStaysOpen()
+        RegisterOpener()
+        File.WriteAllText(Path.Combine(_dir, "narrative.txt"), "Standing posture, front view.")
+        SaveFile("posture.png", ImageFormat.Png)
         Scalar("update patient_images set visit_id = 1 where image_id = 3")
-        Dim grid = OpenWithImages()
-        ' The pdf is a script: started as an executable, it leaves a file behind.
-        Process.Start("chmod", "+x " & Path.Combine(_dir, "report.pdf")).WaitForExit()
-        AnswerMessageBox("Yes")
-        Hover(grid, 2)
-        CallPrivate(grid.FindForm, "C1FlexGrid1_Click", grid, EventArgs.Empty)
+        Dim grid = OpenWithImages("update patient_images set image_path = '" & Win("posture.png") & "', narrative_path = '" & Win("narrative.txt") & "' where image_id = 2")
+        ' The PDF offers the visit's note first, the PNG its narrative file; "Can't Load" opens nothing.
+        For Each col In {2, 1, 3}
+            If col < 3 Then AnswerMessageBox("Yes")
+            Hover(grid, col)
+            CallPrivate(grid.FindForm, "C1FlexGrid1_Click", grid, EventArgs.Empty)
+        Next
         Assert.StartsWith("Lumbar series (AP/lateral)", OpenForms(Of AssociatedNote).Single.txtNote.Text)
+        Dim opened As String() = {}
         For i As Integer = 1 To 50
-            If File.Exists(Path.Combine(_dir, "opened")) Then Exit For
+            If File.Exists(Path.Combine(_dir, "opened")) Then opened = File.ReadAllLines(Path.Combine(_dir, "opened"))
+            If opened.Length = 3 Then Exit For
             Threading.Thread.Sleep(100)
         Next
-        Assert.True(File.Exists(Path.Combine(_dir, "opened")))
+        Assert.Equal({"narrative.txt", "posture.png", "report.pdf"}, opened.Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+        Assert.True(Ui(Function() grid.FindForm.Visible))
     End Sub
 
     <Fact>
@@ -192,6 +235,15 @@ Public Class ImagesTests
 
     <Fact>
     Public Sub ExpandShowsThePictureWithItsInkAndShrinkPutsItBack()
+        ' A 24-bit picture as big as the expanded panel, as case pictures usually are.
+        Using b As New Bitmap(632, 553, PixelFormat.Format24bppRgb)
+            Using g As Graphics = Graphics.FromImage(b)
+                g.Clear(Color.Yellow)
+            End Using
+            b.Save(Path.Combine(_dir, "case.bmp"), ImageFormat.Bmp)
+        End Using
+        Scalar("update case_type set picture_path = '" & Win("case.bmp") & "' where case_type_id = 1")
+        Ui(Sub() swglobals.LoadCaseImages())
         Dim frm = OpenSummary(1, 1, 6)
         Dim panel = Field(Of Panel)(frm, "pnlPicture")
         Dim button = Field(Of Button)(frm, "pbExpandContract")
@@ -203,6 +255,14 @@ Public Class ImagesTests
                Dim ink = Field(Of melralin.solutions.inkcontrols.swInkPicture)(frm, "ipMain")
                Assert.True(ink.Visible)
                Assert.Equal(3, ink.ActiveInk.Strokes.Count)
+               Dim inkColor As Integer = ink.ActiveInk.Strokes(0).DrawingAttributes.Color.ToArgb
+               Using shown As New Bitmap(ink.Width, ink.Height)
+                   Using g As Graphics = Graphics.FromImage(shown)
+                       g.CopyFromScreen(ink.PointToScreen(Point.Empty), Point.Empty, ink.Size)
+                   End Using
+                   Assert.Equal(Color.Yellow.ToArgb, shown.GetPixel(ink.Width \ 2, ink.Height - 5).ToArgb)
+                   Assert.Contains(inkColor, Enumerable.Range(0, ink.Width * ink.Height).Select(Function(i) shown.GetPixel(i Mod ink.Width, i \ ink.Width).ToArgb))
+               End Using
            End Sub)
         ClickAndSettle(button)
         Assert.Equal(small, Ui(Function() panel.Size))
