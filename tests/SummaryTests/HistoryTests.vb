@@ -208,14 +208,7 @@ Public Class HistoryTests
     <Fact>
     Public Sub TitleBarShowsTheNextAppointmentOfTheChosenCase()
         Dim frm = OpenSummary(1, 1, 6)
-        Dim titleBar = Function()
-                           Dim bar As Rectangle = Rectangle.Intersect(New Rectangle(frm.Parent.PointToScreen(frm.Location), New Size(frm.Width, 20)), Windows.Forms.Screen.PrimaryScreen.Bounds)
-                           Dim bmp As New Bitmap(bar.Width, bar.Height)
-                           Using g As Graphics = Graphics.FromImage(bmp)
-                               g.CopyFromScreen(bar.Location, Point.Empty, bar.Size)
-                           End Using
-                           Return bmp
-                       End Function
+        Dim titleBar = Function() Screenshot(New Rectangle(frm.Parent.PointToScreen(frm.Location), New Size(frm.Width, 20)))
         Dim before As Bitmap = Ui(Function() titleBar())
         Ui(Sub()
                Field(Of ComboBox)(frm, "cmbCases").SelectedIndex = 0

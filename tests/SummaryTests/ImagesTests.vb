@@ -236,14 +236,7 @@ Public Class ImagesTests
     <Fact>
     Public Sub ExpandShowsThePictureWithItsInkAndShrinkPutsItBack()
         ' A 24-bit picture as big as the expanded panel, as case pictures usually are.
-        Using b As New Bitmap(632, 553, PixelFormat.Format24bppRgb)
-            Using g As Graphics = Graphics.FromImage(b)
-                g.Clear(Color.Yellow)
-            End Using
-            b.Save(Path.Combine(_dir, "case.bmp"), ImageFormat.Bmp)
-        End Using
-        Scalar("update case_type set picture_path = '" & Win("case.bmp") & "' where case_type_id = 1")
-        Ui(Sub() swglobals.LoadCaseImages())
+        UseYellowCasePicture(Win("case.bmp"), New Size(632, 553), PixelFormat.Format24bppRgb)
         Dim frm = OpenSummary(1, 1, 6)
         Dim panel = Field(Of Panel)(frm, "pnlPicture")
         Dim button = Field(Of Button)(frm, "pbExpandContract")
@@ -256,10 +249,7 @@ Public Class ImagesTests
                Assert.True(ink.Visible)
                Assert.Equal(3, ink.ActiveInk.Strokes.Count)
                Dim inkColor As Integer = ink.ActiveInk.Strokes(0).DrawingAttributes.Color.ToArgb
-               Using shown As New Bitmap(ink.Width, ink.Height)
-                   Using g As Graphics = Graphics.FromImage(shown)
-                       g.CopyFromScreen(ink.PointToScreen(Point.Empty), Point.Empty, ink.Size)
-                   End Using
+               Using shown As Bitmap = Screenshot(New Rectangle(ink.PointToScreen(Point.Empty), ink.Size))
                    Assert.Equal(Color.Yellow.ToArgb, shown.GetPixel(ink.Width \ 2, ink.Height - 5).ToArgb)
                    Assert.Contains(inkColor, Enumerable.Range(0, ink.Width * ink.Height).Select(Function(i) shown.GetPixel(i Mod ink.Width, i \ ink.Width).ToArgb))
                End Using

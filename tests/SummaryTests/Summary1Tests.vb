@@ -82,15 +82,7 @@ Public Class Summary1Tests
 
     <Fact>
     Public Sub PictureIsTheCaseTypePictureWithTheInkOverIt()
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "casetype1.bmp")
-        Using b As New Bitmap(300, 400)
-            Using g As Graphics = Graphics.FromImage(b)
-                g.Clear(Color.Yellow)
-            End Using
-            b.Save(file)
-        End Using
-        Scalar("update case_type set picture_path = '" & file & "' where case_type_id = 1")
-        Ui(Sub() swglobals.LoadCaseImages())
+        UseYellowCasePicture(IO.Path.Combine(IO.Path.GetTempPath(), "casetype1.bmp"), New Size(300, 400), Imaging.PixelFormat.Format32bppArgb)
         Dim frm = OpenSummary(1, 1, 6)
         Ui(Sub()
                Dim ip = Field(Of melralin.solutions.inkcontrols.swInkPicture)(frm, "ipMain")

@@ -174,6 +174,31 @@ Public MustInherit Class TestBase
         Throw New MissingMemberException(target.GetType().Name, name)
     End Function
 
+    ''' <summary>What the screen shows in the area, cut to the screen.</summary>
+    Public Shared Function Screenshot(ByVal area As Rectangle) As Bitmap
+        area.Intersect(Windows.Forms.Screen.PrimaryScreen.Bounds)
+        Dim bmp As New Bitmap(area.Width, area.Height)
+        Using g As Graphics = Graphics.FromImage(bmp)
+            g.CopyFromScreen(area.Location, Point.Empty, area.Size)
+        End Using
+        Return bmp
+    End Function
+
+    ''' <summary>
+    ''' Saves a yellow BMP of the given size and pixel format and makes it, under the path as given
+    ''' (backslashes allowed), the picture of case type 1; the case pictures are loaded again.
+    ''' </summary>
+    Public Shared Sub UseYellowCasePicture(ByVal file As String, ByVal size As Size, ByVal format As Imaging.PixelFormat)
+        Using b As New Bitmap(size.Width, size.Height, format)
+            Using g As Graphics = Graphics.FromImage(b)
+                g.Clear(Color.Yellow)
+            End Using
+            b.Save(file.Replace("\", "/"), Imaging.ImageFormat.Bmp)
+        End Using
+        Scalar("update case_type set picture_path = '" & file & "' where case_type_id = 1")
+        Ui(Sub() swglobals.LoadCaseImages())
+    End Sub
+
     ''' <summary>Runs a query on the test database and returns the first column of the first row.</summary>
     Public Shared Function Scalar(ByVal sql As String) As Object
         Return Ui(Function() New SqlClient.SqlCommand(sql, swglobals.gDBConnection3).ExecuteScalar())
