@@ -120,9 +120,10 @@ Namespace Global.Melralin.Solutions.swfrmStandard
         ''' </summary>
         Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
             MyBase.OnTextChanged(e)
-            Dim xplat As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUI")
-            If IsMdiChild AndAlso IsHandleCreated AndAlso xplat IsNot Nothing Then xplat.GetMethod("InvalidateNC", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).Invoke(Nothing, New Object() {Handle})
+            If IsMdiChild AndAlso IsHandleCreated AndAlso InvalidateFrame IsNot Nothing Then InvalidateFrame.Invoke(Nothing, New Object() {Handle})
         End Sub
+
+        Private Shared ReadOnly InvalidateFrame As Reflection.MethodInfo = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUI")?.GetMethod("InvalidateNC", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
 
         Private Sub swButtonClose_Click(ByVal sender As Object, ByVal e As EventArgs) Handles swButtonClose.Click
             Close()
