@@ -4,7 +4,8 @@
 set -e
 cd "$(dirname "${BASH_SOURCE[0]}")"
 export MONO_IOMAP=all FONTCONFIG_FILE="$PWD/fonts.conf"
-pg_ctlcluster 15 main start 2>/dev/null || true
+# A socket lock left by a server that no longer runs (a machine started from a saved image) stops the start.
+pg_ctlcluster 15 main status >/dev/null 2>&1 || { rm -f /var/run/postgresql/.s.PGSQL.*.lock; pg_ctlcluster 15 main start; }
 as_postgres() { su postgres -c "psql -tAc \"$1\""; }
 as_postgres "select 1 from pg_roles where rolname = 'clinic'" | grep -q 1 ||
   as_postgres "create role clinic login password 'clinic' createdb"
