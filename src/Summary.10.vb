@@ -29,7 +29,7 @@ Partial Public Class Summary
 		Catch excSQL As Exception
 			MessageBox.Show("There was a problem trying to check if a visit exists: " & excSQL.ToString)
 		Finally
-			dr.Close()
+			If dr IsNot Nothing Then dr.Close()
 		End Try
 
 		' The outcome travels in visitId, never in the return value, which is always True.
@@ -52,7 +52,7 @@ Partial Public Class Summary
 			Catch excSql As Exception
 				MessageBox.Show("There was a problem trying to obtain last visit.")
 			Finally
-				dr.Close()
+				If dr IsNot Nothing Then dr.Close()
 			End Try
 
 			If VisitId = 0 Then
@@ -73,7 +73,7 @@ Partial Public Class Summary
 			Catch excsql As Exception
 				MessageBox.Show("There was a problem trying to determine what workflow to open.")
 			Finally
-				dr.Close()
+				If dr IsNot Nothing Then dr.Close()
 			End Try
 		End If
 
@@ -89,7 +89,7 @@ Partial Public Class Summary
 		Catch excsql As Exception
 			MessageBox.Show("There was a problem trying to copying a visit.")
 		Finally
-			dr.Close()
+			If dr IsNot Nothing Then dr.Close()
 		End Try
 
 		' For Origin 1 the case SOAP default outranks the global one; with neither, the visit
@@ -155,6 +155,7 @@ Partial Public Class Summary
 			swglobals.AuditInsert(201, PatientId, CaseId, nNewVisitId, "Create Visit - SUMM New", Today().ToShortDateString, "visits", "", "C")
 		Catch exc As Exception
 			MessageBox.Show("There was a problem trying to create a new visit.")
+			Return False
 		End Try
 
         Return True
@@ -221,9 +222,9 @@ Partial Public Class Summary
 					End If
 				End If
 			End If
-			' With use_default_program "Y" the file always opens in its default program, whether
-			' or not a narrative was shown.
-			swglobals.OpenWithDefaultProgram(arr(3))
+			' With use_default_program "Y" the file, where it exists, opens in its default program,
+			' whether or not a narrative was shown.
+			If IO.File.Exists(arr(3)) Then swglobals.OpenWithDefaultProgram(arr(3))
 		Else
 			If cIm Is Nothing = False Then
 				' display programed images
@@ -251,7 +252,8 @@ Partial Public Class Summary
 						End If
 					End If
 				End If
-				swglobals.OpenWithDefaultProgram(arr(0))
+				' A "Can't Load" cell keeps the image id in field 0 and has no file to open.
+				If IO.File.Exists(arr(0)) Then swglobals.OpenWithDefaultProgram(arr(0))
 			End If
 		End If
 	End Sub
@@ -295,11 +297,11 @@ Partial Public Class Summary
 							Try
 								stream = New IO.FileStream(sPath, IO.FileMode.Open, IO.FileAccess.Read)
 								iImage = Image.FromStream(stream)
-								stream.Close()
 
 								' The grid keeps a clone; the decoded image and its stream are
 								' released right after.
 								fgImages.SetCellImage(_row.Index, _col.Index, (CType(iImage.Clone, Image)))
+								stream.Close()
 
 								If iImage Is Nothing = False Then
 									iImage.Dispose()
@@ -318,6 +320,7 @@ Partial Public Class Summary
 									cellrg.Style = fgImages.Styles("Border")
 								End If
 							Catch exc As Exception
+								If stream Is Nothing = False Then stream.Dispose() : stream = Nothing
 								MsgBox(exc.ToString)
 							End Try
 						Else
@@ -428,6 +431,7 @@ Partial Public Class Summary
 				If i > 4 Then
 					i = 4
 					'exit if try to enter more than 5 rows
+					drComplaint.Close()
 					Exit Do
 				ElseIf nColumn > 3 Then
 					i += 1

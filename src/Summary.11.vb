@@ -114,14 +114,13 @@ Partial Public Class Summary
 
         If bSelected Then
             cmbCases.SelectedIndex = SelectedRow
-        Else
+        ElseIf cmbCases.Items.Count > 0 Then
+            ' A patient with no active case keeps an empty list with nothing selected.
             cmbCases.SelectedIndex = 0
-            ' This assumes the patient has at least one active case, because an empty list has no
-            ' index 0.
             CaseId = _CaseId(0)
         End If
         'We need to find out if we were launched from the Scheduler.  THEN, we need to autoload the first visit
-        If VisitId = -4 Then
+        If VisitId = -4 And cmbCases.SelectedIndex > -1 Then
             ' This is set before the refresh, so later calls of loadCases do not add the combo
             ' items again.
             loadedFromScheduler = True
@@ -334,7 +333,7 @@ Partial Public Class Summary
         Else
             sSQL = "select alert_id, occurs, counter, start_dt, end_dt, counter_multiple, case_id "
             sSQL = sSQL & " from case_alerts "
-            sSQL = sSQL & " where alert_type_id < 0 and  case_type_id in (select case_type_id from cases where patient_id=" & PatientId.ToString & " and (status = 'Active' or status is null))"
+            sSQL = sSQL & " where alert_type_id < 0 and  case_type_id in (select case_type_id from cases where patient_id=" & PatientId.ToString & " and (status = 'Active' or status is null)) and status = 'Active'"
         End If
 
         drAlert = ExecuteReader(gDBConnection1, CommandType.Text, sSQL)

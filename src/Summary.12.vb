@@ -146,7 +146,7 @@ Partial Public Class Summary
             ' Finally still runs on Exit Sub, so the reader is closed on this path too.
             Exit Sub
         Finally
-            dr.Close()
+            If dr IsNot Nothing Then dr.Close()
         End Try
     End Sub
 
@@ -255,7 +255,7 @@ Partial Public Class Summary
         While dr.Read
 
             chiropractor = sNullToEmpty(dr.Item("name"))
-            address = sNullToEmpty(dr.Item("address1")) & ", " & sNullToEmpty(dr.Item("state")) & " " & sNullToEmpty(dr.Item("zip"))
+            address = sNullToEmpty(dr.Item("address1")) & ", " & sNullToEmpty(dr.Item("city")) & ", " & sNullToEmpty(dr.Item("state")) & " " & sNullToEmpty(dr.Item("zip"))
             phone = sNullToEmpty(dr.Item("phone1"))
         End While
         dr.Close()

@@ -99,8 +99,11 @@ Partial Public Class Summary
         ipMain.Width = 632
         ipMain.Height = 553
 
+        OrigInkBmp.Dispose()
         OrigInkBmp = New Bitmap(ipMain.Image.Width, ipMain.Image.Height)
-        OrigInkBmp = ipMain.Image
+        Using g As Graphics = Graphics.FromImage(OrigInkBmp)
+            g.DrawImage(ipMain.Image, 0, 0, OrigInkBmp.Width, OrigInkBmp.Height)
+        End Using
 
         'The picture is just a non-functioning control that I put on the tab to form some lines.
         picMain.Width = _PanelWidth
@@ -297,7 +300,8 @@ Partial Public Class Summary
 
                 End If
 
-                If sFileNameParts(0) = external_id.ToString Then
+                ' A name needs an image part and a date part of at least yyyymmdd; any other stays.
+                If sFileNameParts(0) = external_id.ToString AndAlso sFileNameParts.Length >= 3 AndAlso sFileNameParts(1).Replace(" ", "").Length >= 8 Then
                     My.Computer.FileSystem.CopyFile(sFileName, sTargetImageFolder & "\" & sFile, True)
                     My.Computer.FileSystem.DeleteFile(sFileName)
 
@@ -333,7 +337,7 @@ Partial Public Class Summary
 
                     sAuxImageId = sAuxImageId.Replace(" ", "")
                     ReDim astrImageNameParts(sAuxImageId.Length \ 2 - 1)
-                    For x = 0 To sAuxImageId.Length - 1 Step 2
+                    For x = 0 To sAuxImageId.Length - 2 Step 2
                         astrImageNameParts(x \ 2) = sAuxImageId.Substring(x, 2)
                     Next x
 
@@ -358,6 +362,8 @@ Partial Public Class Summary
                     Catch ex As Exception
                         LogErrorToFile(ex.ToString)
                         LogErrorToFile(sNmg)
+                        ' The file goes back to the import folder, to be registered at the next load.
+                        My.Computer.FileSystem.MoveFile(sTargetImageFolder & "\" & sFile, sFileName, True)
                     End Try
 
                 End If

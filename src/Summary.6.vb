@@ -152,9 +152,9 @@ Partial Public Class Summary
         Me.txtOverVisitsAllowed.Text = ""
         Me.txtVisitCount.ForeColor = Color.Black
         ' _CaseCount is indexed by the selected case, so it must hold one entry per cmbCases item
-        ' and a case must be selected. An index of -1 throws here.
-        txtVisitCount.Text = "Visits: " & _CaseCount.Item(Me.cmbCases.SelectedIndex).ToString
-        If Me.txtVisitsAllowed.Text <> "" Then
+        ' and a case must be selected; a patient with no active case has none and no count.
+        If Me.cmbCases.SelectedIndex > -1 Then txtVisitCount.Text = "Visits: " & _CaseCount.Item(Me.cmbCases.SelectedIndex).ToString
+        If Me.txtVisitsAllowed.Text <> "" And Me.cmbCases.SelectedIndex > -1 Then
 
             txtVisitCount.Text = txtVisitCount.Text & " / " & txtVisitsAllowed.Text
             ' The "***" warning appears from three visits before the limit. With 20 allowed, 17

@@ -211,9 +211,10 @@ Partial Public Class Summary
                     If sNullToEmpty(rdr("picture_path")) <> Nothing And sNullToEmpty(rdr("picture_path")) <> "" Then
                         'check existence of file
                         If File.Exists(sNullToEmpty(rdr("picture_path"))) Then
-                            Dim Stream As New FileStream(sNullToEmpty(rdr("picture_path")), FileMode.Open, FileAccess.Read)
-                            newImage = Image.FromStream(Stream)
-                            Stream.Close()
+                            ' The copy needs no open file; the stream is closed on a failed load too.
+                            Using Stream As New FileStream(sNullToEmpty(rdr("picture_path")), FileMode.Open, FileAccess.Read), picture As Image = Image.FromStream(Stream)
+                                newImage = New Bitmap(picture)
+                            End Using
                         End If
                     End If
                 End While

@@ -356,7 +356,7 @@ Partial Public Class Summary
             Dim TreatmentsHeight, SubjectiveHeight, AssessmentHeight, PlanHeight, ObjectiveHeight As Integer
             TreatmentsHeight = GetDisplayHeight("{\rtf1 " & TreatmentsStr & " }", Me.fgHistory.Cols("colTreatments").Width)
             SubjectiveHeight = GetDisplayHeight("{\rtf1 " & SubjectiveStr & " }", Me.fgHistory.Cols("colSubjective").Width)
-            AssessmentHeight = GetDisplayHeight("{\rtf1 " & AssessmentStr & " }", Me.fgHistory.Cols("colAssessment").Width)
+            If cbIncludeAssessment.Checked Then AssessmentHeight = GetDisplayHeight("{\rtf1 " & AssessmentStr & " }", Me.fgHistory.Cols("colAssessment").Width)
             PlanHeight = GetDisplayHeight("{\rtf1 " & PlanStr & " }", Me.fgHistory.Cols("colPlan").Width)
             ObjectiveHeight = GetDisplayHeight("{\rtf1 " & ObjectiveStr & " }", Me.fgHistory.Cols("colObjective").Width)
             cr.Height = TreatmentsHeight

@@ -275,6 +275,7 @@ Partial Public Class Summary
                 iMaxformattedTextHeight = .Font.Height + 1
             End If
         End With
+        rtb.Font.Dispose() : rtb.Dispose()
         Return iMaxformattedTextHeight
     End Function
 

@@ -22,6 +22,12 @@ Public Class AlertsTests
     End Sub
 
     <Fact>
+    Public Sub InactiveCaseAlertsOfNegativeTypeAreNotLaunched()
+        Scalar("update case_alerts set status = 'InActive' where alert_id = 9")
+        Assert.DoesNotContain("Claim number", LaunchedAlerts())
+    End Sub
+
+    <Fact>
     Public Sub EveryNVisitsAlertsFollowTheCaseVisitCount()
         ' Eight visits: every 4th shows; every 3rd and visit numbers 3, 6, 10 do not.
         Scalar("insert into visits (visit_id, patient_id, case_id, visit_date, visit_type_id, row_version) values (20, 1, 1, current_date - 3, 2, 1), (21, 1, 1, current_date - 1, 2, 1)")

@@ -114,7 +114,7 @@ Public Class HistoryTests
                Assert.Equal({D(-6) & vbCrLf & "Keller, Anna", "S"}, {m(5, 1), m(5, 2)})
                Assert.StartsWith(" Overall Pain Today: 3 " & vbCrLf & " Overall Health Today: 8", CStr(m(5, 3)))
                Dim p = m.PrintParameters
-               Assert.Equal(vbCrLf & vbCrLf & vbCrLf & "Robert Miller" & vbTab & "Riverside Chiropractic" & vbCrLf & "250 River Road, IL 62701" & vbCrLf & "555-555-0123" & vbTab & Format(Date.Now, "d") & vbCrLf & vbCrLf & vbCrLf, p.Header)
+               Assert.Equal(vbCrLf & vbCrLf & vbCrLf & "Robert Miller" & vbTab & "Riverside Chiropractic" & vbCrLf & "250 River Road, Springfield, IL 62701" & vbCrLf & "555-555-0123" & vbTab & Format(Date.Now, "d") & vbCrLf & vbCrLf & vbCrLf, p.Header)
                Assert.Equal(vbTab & "Page {0} of {1}", p.Footer)
                Assert.True(p.PrintDocument.DefaultPageSettings.Landscape)
                Assert.Equal(PrintGridFlags.FitToPageWidth, p.PrintGridFlags)

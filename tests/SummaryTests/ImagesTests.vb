@@ -141,13 +141,15 @@ Public Class ImagesTests
         swglobals.gDisplayImagesOnSummary = True
         swglobals.gExistingImagesPath = Win("")
         swglobals.gExternalXrays = "2020 X-Rays (Internal)"
-        For Each name In {"EXT-1001-20240115-1.png", "1-20240220-2.png", "2-20240220-1.png"}
+        For Each name In {"EXT-1001-20240115-1.png", "1-20240220-2.png", "2-20240220-1.png", "1-scan.png", "1-2024-3.png"}
             File.WriteAllText(Path.Combine(_dir, name), "x")
         Next
+        ' Names without an image part or a whole date stay; an import error would show a box at each load.
         For i As Integer = 1 To 2
+            AnswerMessageBox("OK")
             Ui(Sub() OpenSummary(1, 1, 6).Close())
         Next
-        Assert.Equal({"2-20240220-1.png"}, Directory.GetFiles(_dir).Select(Function(f) Path.GetFileName(f)))
+        Assert.Equal({"1-2024-3.png", "1-scan.png", "2-20240220-1.png"}, Directory.GetFiles(_dir).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
         Assert.Equal("2024-01-15 - 1", Scalar("select description from patient_images where image_path = '" & Win("1\EXT-1001\EXT-1001-20240115-1.png") & "'"))
         Assert.Equal("2024-02-20 - 2", Scalar("select description from patient_images where image_path = '" & Win("1\1\1-20240220-2.png") & "'"))
         Assert.Equal(2, CInt(Scalar("select count(*) from patient_images where patient_id = 1 and image_id > 5")))

@@ -44,6 +44,16 @@ Public Class Summary1Tests
     End Sub
 
     <Fact>
+    Public Sub OpensForAPatientWithNoActiveCase()
+        Scalar("update cases set status = 'InActive' where patient_id = 4")
+        ' As the start opens it, and as the scheduler does (-4).
+        For Each visitId In {0, -4}
+            Dim frm = OpenSummary(4, 6, visitId)
+            Assert.Equal("0 True", Ui(Function() Field(Of ComboBox)(frm, "cmbCases").Items.Count & " " & frm.Visible))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub WithoutStructuredComplaintsShowsTheChiefComplaintText()
         Dim frm = OpenSummary(2, 3, 10)
         Ui(Sub()
