@@ -351,8 +351,8 @@ Partial Public Class Summary
                 Me.fgHistory.Font = New Drawing.Font(fgHistoryFont, FontStyle.Regular)
                 Me.fgMod.Font = New Drawing.Font(fgHistoryFont, FontStyle.Regular)
             End If
-            ' The row takes the tallest of the five measured cells. For example, heights of 40,
-            ' 85, 0, 0 and 60 give a row height of 85.
+            ' The row takes the tallest of the measured cells, the assessment only when it is shown.
+            ' For example, heights of 40, 85, 0, 0 and 60 give a row height of 85.
             Dim TreatmentsHeight, SubjectiveHeight, AssessmentHeight, PlanHeight, ObjectiveHeight As Integer
             TreatmentsHeight = GetDisplayHeight("{\rtf1 " & TreatmentsStr & " }", Me.fgHistory.Cols("colTreatments").Width)
             SubjectiveHeight = GetDisplayHeight("{\rtf1 " & SubjectiveStr & " }", Me.fgHistory.Cols("colSubjective").Width)
