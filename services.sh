@@ -4,8 +4,15 @@
 set -e
 cd "$(dirname "${BASH_SOURCE[0]}")"
 export MONO_IOMAP=all FONTCONFIG_FILE="$PWD/fonts.conf"
-# A socket lock left by a server that no longer runs (a machine started from a saved image) stops the start.
-pg_ctlcluster 15 main status >/dev/null 2>&1 || { rm -f /var/run/postgresql/.s.PGSQL.*.lock; pg_ctlcluster 15 main start; }
+# A server that no longer runs (a machine started from a saved image) leaves its pid file, socket and lock
+# behind, and its pid may now be another process's: only a live postgres process counts as the server.
+pgdata=/var/lib/postgresql/15/main
+if ! pg_isready -q; then
+  [ "$(ps -o comm= -p "$(head -1 $pgdata/postmaster.pid 2>/dev/null)" 2>/dev/null)" = postgres ] ||
+    rm -f $pgdata/postmaster.pid /var/run/postgresql/.s.PGSQL.*
+  pg_ctlcluster 15 main status >/dev/null 2>&1 || pg_ctlcluster 15 main start
+  for i in $(seq 60); do pg_isready -q && break; sleep 0.5; done
+fi
 as_postgres() { su postgres -c "psql -tAc \"$1\""; }
 as_postgres "select 1 from pg_roles where rolname = 'clinic'" | grep -q 1 ||
   as_postgres "create role clinic login password 'clinic' createdb"
