@@ -4,14 +4,16 @@
 set -e
 cd "$(dirname "${BASH_SOURCE[0]}")"
 export MONO_IOMAP=all FONTCONFIG_FILE="$PWD/fonts.conf"
-# A server that no longer runs (a machine started from a saved image) leaves its pid file, socket and lock
-# behind, and its pid may now be another process's: only a live postgres process counts as the server.
+# A server that does not answer on its socket (a machine started from a saved image keeps the pid file,
+# socket and lock of a server whose pid or socket may now be another's) is stopped and its files removed.
 pgdata=/var/lib/postgresql/15/main
-if ! pg_isready -q; then
-  [ "$(ps -o comm= -p "$(head -1 $pgdata/postmaster.pid 2>/dev/null)" 2>/dev/null)" = postgres ] ||
-    rm -f $pgdata/postmaster.pid /var/run/postgresql/.s.PGSQL.*
-  pg_ctlcluster 15 main status >/dev/null 2>&1 || pg_ctlcluster 15 main start
-  for i in $(seq 60); do pg_isready -q && break; sleep 0.5; done
+pg_up() { for i in $(seq $1); do pg_isready -q && return; sleep 0.5; done; return 1; }
+if ! pg_up 10; then
+  pkill -QUIT -x postgres && sleep 2; pkill -KILL -x postgres || true
+  rm -f $pgdata/postmaster.pid /var/run/postgresql/.s.PGSQL.*
+  pg_ctlcluster 15 main start || true
+  pg_up 60 || { pg_lsclusters; ps -eo pid,user,args | grep [p]ostgres; ls -la /var/run/postgresql
+    tail -20 /var/log/postgresql/postgresql-15-main.log; exit 1; }
 fi
 as_postgres() { su postgres -c "psql -tAc \"$1\""; }
 as_postgres "select 1 from pg_roles where rolname = 'clinic'" | grep -q 1 ||
