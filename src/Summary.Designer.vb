@@ -1,5 +1,14 @@
 Option Strict Off
 Option Explicit On 
+Imports swfrmStandard.swfrmStandard
+Imports swWindowControls
+Imports swinkcontrols
+Imports System.Drawing.Printing
+Imports dbHelper
+Imports swgLobals
+Imports Microsoft.Ink
+Imports Melralin.SchedulerShared
+Imports System.Data.SqlClient
 
 Partial Public Class Summary
     Inherits Melralin.Solutions.swfrmStandard.swfrmStandard
