@@ -101,7 +101,7 @@ Partial Public Class Summary
     Dim _bdrBrush As SolidBrush 'Setups what the border drawing object looks like
     Dim _bdrOutside As Int32    'Width of the gray portion of the border
     Dim _bdrInside As Int32     'Width of the inner black portion of the border
-    Dim _m As System.Drawing.Printing.Margins   'stored printer margins for drawing the border during printing
+    Dim _bdrMargins As System.Drawing.Printing.Margins   'Margins of the image cell border being drawn
     ''' <summary>
     ''' An Image also wraps a GDI+ handle, so dispose the old bitmap before another one is stored
     ''' here.

@@ -37,7 +37,7 @@ Partial Public Class Summary
         address = "100 Example Street"
         phone = "555-555-0100"
         pName = gnCurrentPatientName
-        _m = New Margins(0, 0, 0, 0)
+        _bdrMargins = New Margins(0, 0, 0, 0)
         OrigInkBmp = New Bitmap(Me.Width, Me.Height)
         _Complaints = New ArrayList()
         loadedFromScheduler = False
@@ -131,7 +131,7 @@ Partial Public Class Summary
         If gRunningQuixote = False Then
             btnExam.Visible = False
         Else
-            If gQuixoteVisitId = 0 Or gQuixoteVisitId <= 0 Then
+            If gQuixoteVisitId <= 0 Then
                 btnExam.Visible = False
             End If
         End If
@@ -328,40 +328,40 @@ Partial Public Class Summary
                     End If
 
 
-                    Dim sAuxImageId As String = sFileNameParts(1)
-                    Dim astrImageNameParts() As String
+                    Dim sDatePart As String = sFileNameParts(1)
+                    Dim astrDatePairs() As String
                     Dim x As Integer
-                    Dim sNmg As String
+                    Dim sInsert As String
                     Dim sDate As String
 
 
-                    sAuxImageId = sAuxImageId.Replace(" ", "")
-                    ReDim astrImageNameParts(sAuxImageId.Length \ 2 - 1)
-                    For x = 0 To sAuxImageId.Length - 2 Step 2
-                        astrImageNameParts(x \ 2) = sAuxImageId.Substring(x, 2)
+                    sDatePart = sDatePart.Replace(" ", "")
+                    ReDim astrDatePairs(sDatePart.Length \ 2 - 1)
+                    For x = 0 To sDatePart.Length - 2 Step 2
+                        astrDatePairs(x \ 2) = sDatePart.Substring(x, 2)
                     Next x
 
-                    sDate = astrImageNameParts(0) & astrImageNameParts(1) & "-" & astrImageNameParts(2) & "-" & astrImageNameParts(3)
+                    sDate = astrDatePairs(0) & astrDatePairs(1) & "-" & astrDatePairs(2) & "-" & astrDatePairs(3)
 
                     sImageId = sDate & " - " & sImageId
 
                     sImagePath = (sTargetImageFolder & "\" & sFile).Replace("'", "''")
 
-                    sNmg = "declare @nImageId int, @nSequenceNo int "
-                    sNmg += "if not exists (select * from patient_images where patient_id = " & PatientId.ToString & " and image_path = '" & sImagePath & "') "
-                    sNmg += " begin "
-                    sNmg += " select @nImageId = max(image_id) from patient_images "
-                    sNmg += " select @nSequenceNo = max(sequence_no) from patient_images where patient_id = " & PatientId.ToString
-                    sNmg += " if @nImageId is null select @nImageId = 0 select @nImageId = @nImageId + 1 "
-                    sNmg += " if @nSequenceNo is null select @nSequenceNo = 0 select @nSequenceNo = @nSequenceNo + 1 "
-                    sNmg += "insert into patient_images (patient_id, image_id, image_type_id, sequence_no, image_dt, image_path, display_on_summary, row_version, description ) values ("
-                    sNmg += PatientId.ToString & ", @nImageId, 1, @nSequenceNo, dbo.offsetdate(" & gTimeOffset.ToString & "), '" & sImagePath & "', 'Y', 1, '" & sImageId.Replace("'", "''") & "') "
-                    sNmg += " end "
+                    sInsert = "declare @nImageId int, @nSequenceNo int "
+                    sInsert += "if not exists (select * from patient_images where patient_id = " & PatientId.ToString & " and image_path = '" & sImagePath & "') "
+                    sInsert += " begin "
+                    sInsert += " select @nImageId = max(image_id) from patient_images "
+                    sInsert += " select @nSequenceNo = max(sequence_no) from patient_images where patient_id = " & PatientId.ToString
+                    sInsert += " if @nImageId is null select @nImageId = 0 select @nImageId = @nImageId + 1 "
+                    sInsert += " if @nSequenceNo is null select @nSequenceNo = 0 select @nSequenceNo = @nSequenceNo + 1 "
+                    sInsert += "insert into patient_images (patient_id, image_id, image_type_id, sequence_no, image_dt, image_path, display_on_summary, row_version, description ) values ("
+                    sInsert += PatientId.ToString & ", @nImageId, 1, @nSequenceNo, dbo.offsetdate(" & gTimeOffset.ToString & "), '" & sImagePath & "', 'Y', 1, '" & sImageId.Replace("'", "''") & "') "
+                    sInsert += " end "
                     Try
-                        dbHelper.ExecuteNonQuery(gDBConnection1, CommandType.Text, sNmg)
+                        dbHelper.ExecuteNonQuery(gDBConnection1, CommandType.Text, sInsert)
                     Catch ex As Exception
                         LogErrorToFile(ex.ToString)
-                        LogErrorToFile(sNmg)
+                        LogErrorToFile(sInsert)
                         ' The file goes back to the import folder, to be registered at the next load.
                         My.Computer.FileSystem.MoveFile(sTargetImageFolder & "\" & sFile, sFileName, True)
                     End Try
@@ -429,25 +429,25 @@ Partial Public Class Summary
 
     Private Function GetBorderMargins(ByVal row As Integer, ByVal col As Integer) As Margins
         ' init margins
-        _m.Left = 0
-        _m.Right = 0
-        _m.Top = 0
-        _m.Bottom = 0
+        _bdrMargins.Left = 0
+        _bdrMargins.Right = 0
+        _bdrMargins.Top = 0
+        _bdrMargins.Bottom = 0
 
         ' get our custom range (null if none)
         Dim rg As C1.Win.C1FlexGrid.CellRange = fgImages.GetCellRange(row, col)
         If rg.Style Is Nothing OrElse rg.Style.Name <> "Border" Then
-            Return _m
+            Return _bdrMargins
         End If
 
         ' get top margin
-        _m.Top = _bdrOutside
+        _bdrMargins.Top = _bdrOutside
         If row > fgImages.Rows.Fixed Then
             ' start with border above
             rg.r1 = row - 1
             rg.r2 = row - 1
             If Not rg.Style Is Nothing AndAlso rg.Style.Name = "Border" Then
-                _m.Top = 0
+                _bdrMargins.Top = 0
             End If
             ' end with border for this cell
             rg.r1 = row
@@ -455,13 +455,13 @@ Partial Public Class Summary
         End If
 
         ' get left margin
-        _m.Left = _bdrOutside
+        _bdrMargins.Left = _bdrOutside
         If col > fgImages.Cols.Fixed Then
             ' start with border to the left
             rg.c1 = col - 1
             rg.c2 = col - 1
             If Not rg.Style Is Nothing AndAlso rg.Style.Name = "Border" Then
-                _m.Left = 0
+                _bdrMargins.Left = 0
             End If
             ' end with border for this cell
             rg.c1 = col
@@ -470,13 +470,13 @@ Partial Public Class Summary
 
         'get bottom margin
 
-        _m.Bottom = _bdrOutside
+        _bdrMargins.Bottom = _bdrOutside
         If row < fgImages.Rows.Count - 1 Then
             ' start with border below
             rg.r1 = row + 1
             rg.r2 = row + 1
             If Not rg.Style Is Nothing AndAlso rg.Style.Name = "Border" Then
-                _m.Bottom = _bdrInside
+                _bdrMargins.Bottom = _bdrInside
             End If
             ' end with border for this cell
             rg.r1 = row
@@ -485,13 +485,13 @@ Partial Public Class Summary
 
         'get right margin
 
-        _m.Right = _bdrOutside
+        _bdrMargins.Right = _bdrOutside
         If col < fgImages.Cols.Count - 1 Then
             ' start with border to the right
             rg.c1 = col + 1
             rg.c2 = col + 1
             If Not rg.Style Is Nothing AndAlso rg.Style.Name = "Border" Then
-                _m.Right = _bdrInside
+                _bdrMargins.Right = _bdrInside
             End If
             ' end with border for this cell
             rg.c1 = col
@@ -499,7 +499,7 @@ Partial Public Class Summary
         End If
 
         ' done
-        Return _m
+        Return _bdrMargins
     End Function
 
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
