@@ -18,8 +18,7 @@ Partial Public Class Summary
 
 #Region "Form load code"
     Public Overrides Function LoadComplete(ByVal bnew As Boolean) As Boolean
-        Dim gc As Microsoft.Ink.Ink = New Microsoft.Ink.Ink
-        Dim dsgs As Microsoft.Ink.Strokes
+        Dim inkStrokes As Microsoft.Ink.Strokes
         Dim dImage As Image
         Dim SQL As String = ""
         Dim binit As Boolean = False
@@ -31,15 +30,15 @@ Partial Public Class Summary
         ' A failure while reading the ink is only logged, and the rest of the screen still loads.
         Try
             If gRunningOnTabletPC Then
-                dsgs = CType(Me.ipMain, Microsoft.Ink.InkPicture).Ink.Strokes
+                inkStrokes = Me.ipMain.Ink.Strokes
             Else
-                dsgs = Me.ipMain._InkOverlay.Ink.Strokes
+                inkStrokes = Me.ipMain._InkOverlay.Ink.Strokes
             End If
 
             If gSystemDebugLevel > 0 Then LogErrorToFile("SUMMARY: before inkstrokes > 0")
             ' When ink exists, it is flattened into a single image for picMain and the live ink
             ' control is hidden.
-            If dsgs.Count > 0 Then
+            If inkStrokes.Count > 0 Then
                 dImage = Me.ipMain.GenerateCombinedImage2()
                 Me.AutosizeImage(dImage, Me.picMain, PictureBoxSizeMode.CenterImage)
                 Me.picMain.Visible = True
@@ -210,10 +209,10 @@ Partial Public Class Summary
             If _Complaints.Count > 0 Then
                 ' Every grid cell is tested, fixed cells included. Contains compares with Equals,
                 ' so a cell value must have the same type as the stored complaint to be checked.
-                For xx As Integer = 0 To fgGraphComplaintAreas.Rows.Count - 1
-                    For yy As Integer = 0 To fgGraphComplaintAreas.Cols.Count - 1
-                        If _Complaints.Contains(Me.fgGraphComplaintAreas(xx, yy)) Then
-                            fgGraphComplaintAreas.SetCellCheck(xx, yy, C1.Win.C1FlexGrid.CheckEnum.Checked)
+                For row As Integer = 0 To fgGraphComplaintAreas.Rows.Count - 1
+                    For col As Integer = 0 To fgGraphComplaintAreas.Cols.Count - 1
+                        If _Complaints.Contains(Me.fgGraphComplaintAreas(row, col)) Then
+                            fgGraphComplaintAreas.SetCellCheck(row, col, C1.Win.C1FlexGrid.CheckEnum.Checked)
                         End If
                     Next
                 Next
@@ -309,7 +308,7 @@ Partial Public Class Summary
 
         Try
             Dim scale As Double
-            Dim tempProp As Double
+            Dim widthProp As Double
             Dim heightProp As Double
             Dim bmpThumb As Bitmap
             Dim grThumb As Graphics
@@ -325,13 +324,13 @@ Partial Public Class Summary
                 ' The image is shrunk by the larger of the two ratios so that it fits both
                 ' dimensions. An 800x600 image in a 400x400 box gives ratios of 2 and 1.5, so the
                 ' scale is 2 and the thumbnail is 400x300.
-                tempProp = CDbl(bmpPhoto.Width / picBox.Width)
-                heightProp = CDbl(bmpPhoto.Height / picBox.Height)
+                widthProp = bmpPhoto.Width / picBox.Width
+                heightProp = bmpPhoto.Height / picBox.Height
 
-                If tempProp > 1 Or heightProp > 1 Then
+                If widthProp > 1 Or heightProp > 1 Then
 
-                    If tempProp > heightProp Then
-                        scale = tempProp
+                    If widthProp > heightProp Then
+                        scale = widthProp
                     Else
                         scale = heightProp
                     End If
@@ -346,7 +345,7 @@ Partial Public Class Summary
                 Else
 
                     'just create a new bitmap immediately
-                    bmpThumb = New Bitmap(CType(bmpPhoto.Width, Integer), CType(bmpPhoto.Height, Integer))
+                    bmpThumb = New Bitmap(bmpPhoto.Width, bmpPhoto.Height)
                     bmpThumb.SetResolution(bmpPhoto.HorizontalResolution, bmpPhoto.VerticalResolution)
                     grThumb = Graphics.FromImage(bmpThumb)
                     grThumb.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
