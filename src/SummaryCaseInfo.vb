@@ -63,7 +63,7 @@ Partial Public Class Summary
                 txtDiagnosis.Text = DiagnosisComments
             Else
                 ' Comments go on their own line after the code list.
-                txtDiagnosis.Text = txtDiagnosis.Text + Chr(13) + Chr(10) + DiagnosisComments
+                txtDiagnosis.Text = txtDiagnosis.Text + vbCrLf + DiagnosisComments
             End If
         End If
     End Sub
@@ -293,7 +293,7 @@ Partial Public Class Summary
         gnCurrentCaseId = CaseId
         gCurrentVisitDate = VisitDt
         ' A zero workflow id is passed to WorxFlow as -1.
-        If WfId = 0 Or WfId = 0 Then
+        If WfId = 0 Then
             WfId = -1
         End If
 
