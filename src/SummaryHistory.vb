@@ -15,24 +15,25 @@ Partial Public Class Summary
         Dim TreatmentsStr As String
         Dim DoctorName As String = ""
         Dim vid As String
-        Dim sqlSubjective As String
-        Dim sqlObjective As String
+        Dim sqlVisits As String
+        Dim sqlVisitDetail As String
+        Dim sqlProvider As String
         Dim InitialComplaintsText As String
         Dim ReassessmentComplaintsText As String
-        Dim SubjectivePhrase, TreatmentsPhrase, AssessmentPhrase, ObjectivePhrase, Planctr, PatternTest As String
-        Dim AssessmentStr, PlanStr, FixationStr, x As String
+        Dim SubjectivePhrase, TreatmentsPhrase, AssessmentPhrase, ObjectivePhrase, PlanPhrase, FixationStr As String
+        Dim AssessmentStr, PlanStr, SubluxationStr, OverallStr As String
         Dim ProviderFullName As String = ""
 
         SubjectivePhrase = ""
         TreatmentsPhrase = ""
         AssessmentPhrase = ""
         ObjectivePhrase = ""
-        Planctr = ""
+        PlanPhrase = ""
         ObjectiveStr = ""
         AssessmentStr = ""
         PlanStr = ""
+        SubluxationStr = ""
         FixationStr = ""
-        PatternTest = ""
         rowcounter = 0
         InitialComplaintsText = ""
         ReassessmentComplaintsText = ""
@@ -41,8 +42,8 @@ Partial Public Class Summary
         Me.fgHistory.Rows.RemoveRange(1, Me.fgHistory.Rows.Count - 1)
         ' Read once before the loop and used for every visit that has no treating provider of its
         ' own.
-        sqlObjective = "select last_name, first_name from providers where provider_id = " & Me.CaseProviderId.ToString
-        rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection1, CommandType.Text, sqlObjective)
+        sqlProvider = "select last_name, first_name from providers where provider_id = " & Me.CaseProviderId.ToString
+        rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection1, CommandType.Text, sqlProvider)
         If rs1.Read Then
             ProviderFullName = sNullToEmpty(rs1("last_name"))
             If sNullToEmpty(rs1("first_name")) <> "" Then
@@ -53,22 +54,22 @@ Partial Public Class Summary
         ' The later code reads columns 2, 3, 4, 5, 9 and 10 by position (overall_pain,
         ' overall_health, subjective_comments, notes, OtherText, plan_comments), so columns must
         ' not be inserted, removed or reordered ahead of plan_comments.
-        vid = "select a.visit_id, visit_date, overall_pain, overall_health, b.subjective_comments, c.notes, treating_provider_id, ExacerbationText, NewConditionText, OtherText, plan_comments, assessment_status, assessment_change, d.complaints_opening_notes, d.complaints_notes from visits a left outer join soap b on a.visit_id = b.visit_id left outer join phys_exam_daily_treatments c on a.visit_id = c.visit_id left outer join visits2 d on a.visit_id = d.visit_id where patient_id = " & PatientId.ToString & " and case_id = " & Me.CaseId.ToString
+        sqlVisits = "select a.visit_id, visit_date, overall_pain, overall_health, b.subjective_comments, c.notes, treating_provider_id, ExacerbationText, NewConditionText, OtherText, plan_comments, assessment_status, assessment_change, d.complaints_opening_notes, d.complaints_notes from visits a left outer join soap b on a.visit_id = b.visit_id left outer join phys_exam_daily_treatments c on a.visit_id = c.visit_id left outer join visits2 d on a.visit_id = d.visit_id where patient_id = " & PatientId.ToString & " and case_id = " & Me.CaseId.ToString
         If cbShowAll.Checked = False Then
             ' The first 10 characters of the "u" pattern are the year-month-day part, so only
             ' dates are compared. BETWEEN includes both ends.
-            vid = vid & " and visit_date between '" & Me.dtpFromDt.Value.ToString("u").Substring(0, 10) & "' and '" & Me.dtpToDt.Value.ToString("u").Substring(0, 10) & "'"
+            sqlVisits = sqlVisits & " and visit_date between '" & Me.dtpFromDt.Value.ToString("u").Substring(0, 10) & "' and '" & Me.dtpToDt.Value.ToString("u").Substring(0, 10) & "'"
         End If
         ' Ordinals refer to the select list. Newest visit_date comes first, and visit_id
         ' descending orders several visits on the same date.
-        vid = vid & " order by 2 desc, 1 desc"
-        rs = dbHelper.ExecuteReader(swglobals.gDBConnection1, CommandType.Text, vid)
+        sqlVisits = sqlVisits & " order by 2 desc, 1 desc"
+        rs = dbHelper.ExecuteReader(swglobals.gDBConnection1, CommandType.Text, sqlVisits)
         ' All accumulators are cleared for each visit so text does not carry over from the
         ' previous row.
         Do While rs.Read
             SubjectiveStr = ""
             TreatmentsStr = ""
-            x = ""
+            OverallStr = ""
             AssessmentStr = ""
             PlanStr = ""
             ObjectiveStr = ""
@@ -76,14 +77,14 @@ Partial Public Class Summary
             TreatmentsPhrase = ""
             AssessmentPhrase = ""
             ObjectivePhrase = ""
-            Planctr = ""
+            PlanPhrase = ""
+            SubluxationStr = ""
             FixationStr = ""
-            PatternTest = ""
             InitialComplaintsText = sNullToEmpty(rs("complaints_opening_notes"))
             ReassessmentComplaintsText = sNullToEmpty(rs("complaints_notes"))
 
             cr = Me.fgHistory.Rows.Add
-            ' vid now holds the visit id as text and is spliced into every per-visit query below.
+            ' vid holds the visit id as text and is spliced into every per-visit query below.
             vid = rs(0).ToString
             'The first column has the visit date
             Me.fgHistory(cr.Index, 0) = dtNullToEmpty(rs("visit_date")).ToShortDateString
@@ -93,11 +94,11 @@ Partial Public Class Summary
             ' A missing or zero treating provider falls back to the case provider read above. If
             ' the provider lookup returns no row, no name is added under the date.
             If intNullToEmpty(rs("treating_provider_id")) <> 0 Then
-                sqlSubjective = "select last_name, first_name from providers where provider_id = " & intNullToEmpty(rs("treating_provider_id")).ToString
+                sqlVisitDetail = "select last_name, first_name from providers where provider_id = " & intNullToEmpty(rs("treating_provider_id")).ToString
                 ' The visit reader rs is still open on gDBConnection1, so every lookup inside the
                 ' loop goes through gDBConnection2. SqlClient allows only one open reader per
                 ' connection unless multiple active result sets are enabled.
-                rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection2, CommandType.Text, sqlSubjective)
+                rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection2, CommandType.Text, sqlVisitDetail)
                 If rs1.Read Then
                     DoctorName = sNullToEmpty(rs1("last_name"))
                     If sNullToEmpty(rs1("first_name")) <> "" Then
@@ -140,17 +141,17 @@ Partial Public Class Summary
             End If
 
             If sNullToEmpty(rs(2)) <> "" Then
-                x = "Overall Pain Today: " & sNullToEmpty(rs(2))
+                OverallStr = "Overall Pain Today: " & sNullToEmpty(rs(2))
             End If
             If sNullToEmpty(rs(3)) <> "" Then
-                If x <> "" Then
-                    x = x & " \par Overall Health Today: " & sNullToEmpty(rs(3))
+                If OverallStr <> "" Then
+                    OverallStr = OverallStr & " \par Overall Health Today: " & sNullToEmpty(rs(3))
                 Else
-                    x = "Overall Health Today: " & sNullToEmpty(rs(3))
+                    OverallStr = "Overall Health Today: " & sNullToEmpty(rs(3))
                 End If
             End If
-            If x <> "" Then
-                SubjectiveStr = x & " \par " & SubjectiveStr
+            If OverallStr <> "" Then
+                SubjectiveStr = OverallStr & " \par " & SubjectiveStr
             End If
             If sNullToEmpty(rs(4)) <> "" Then
                 ' Cell text is RTF, so CR/LF pairs become \par paragraph breaks. Otherwise the
@@ -174,8 +175,8 @@ Partial Public Class Summary
             SubjectivePhrase = ""
             ' Phrases from custom screens in this category are joined with two spaces into one
             ' paragraph.
-            sqlSubjective = "select phrase from phys_exam_custom a, custom_screens b Where a.visit_id = " & vid & " and a.screen_id = b.screen_id and a.button_id = b.button_id and b.category = '" & "Subjective" & "'"
-            rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection2, CommandType.Text, sqlSubjective)
+            sqlVisitDetail = "select phrase from phys_exam_custom a, custom_screens b Where a.visit_id = " & vid & " and a.screen_id = b.screen_id and a.button_id = b.button_id and b.category = '" & "Subjective" & "'"
+            rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection2, CommandType.Text, sqlVisitDetail)
             While rs1.Read
                 If SubjectivePhrase = "" Then
                     SubjectivePhrase = SubjectivePhrase + sNullToEmpty(rs1("phrase"))
@@ -195,8 +196,8 @@ Partial Public Class Summary
 
             TreatmentsPhrase = ""
             ' The doubled apostrophe puts a literal quote inside the SQL string constant.
-            sqlSubjective = "select phrase from phys_exam_custom a, custom_screens b Where a.visit_id = " & vid & " and a.screen_id = b.screen_id and a.button_id = b.button_id and b.category = '" & "Today''s Treatments" & "'"
-            rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection2, CommandType.Text, sqlSubjective)
+            sqlVisitDetail = "select phrase from phys_exam_custom a, custom_screens b Where a.visit_id = " & vid & " and a.screen_id = b.screen_id and a.button_id = b.button_id and b.category = '" & "Today''s Treatments" & "'"
+            rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection2, CommandType.Text, sqlVisitDetail)
             While rs1.Read
                 If TreatmentsPhrase = "" Then
                     TreatmentsPhrase = TreatmentsPhrase + sNullToEmpty(rs1("phrase"))
@@ -227,8 +228,8 @@ Partial Public Class Summary
             Me.fgHistory(cr.Index, "colTreatments") = "{\rtf1 " & TreatmentsStr & " }"
             If cbIncludeAssessment.Checked Then
 
-                sqlSubjective = "select phrase from phys_exam_custom a, custom_screens b Where a.visit_id = " & vid & " and a.screen_id = b.screen_id and a.button_id = b.button_id and b.category = '" & "Assessment" & "'"
-                rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection2, CommandType.Text, sqlSubjective)
+                sqlVisitDetail = "select phrase from phys_exam_custom a, custom_screens b Where a.visit_id = " & vid & " and a.screen_id = b.screen_id and a.button_id = b.button_id and b.category = '" & "Assessment" & "'"
+                rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection2, CommandType.Text, sqlVisitDetail)
                 While rs1.Read
                     If AssessmentPhrase = "" Then
                         AssessmentPhrase = AssessmentPhrase + sNullToEmpty(rs1("phrase"))
@@ -259,21 +260,21 @@ Partial Public Class Summary
                     End If
                 End If
 
-                sqlSubjective = "select phrase from phys_exam_custom a, custom_screens b Where a.visit_id = " & vid & " and a.screen_id = b.screen_id and a.button_id = b.button_id and b.category = '" & "Plan" & "'"
-                rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection2, CommandType.Text, sqlSubjective)
+                sqlVisitDetail = "select phrase from phys_exam_custom a, custom_screens b Where a.visit_id = " & vid & " and a.screen_id = b.screen_id and a.button_id = b.button_id and b.category = '" & "Plan" & "'"
+                rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection2, CommandType.Text, sqlVisitDetail)
                 While rs1.Read
-                    If Planctr = "" Then
-                        Planctr = Planctr + sNullToEmpty(rs1("phrase"))
+                    If PlanPhrase = "" Then
+                        PlanPhrase = PlanPhrase + sNullToEmpty(rs1("phrase"))
                     Else
-                        Planctr = Planctr + "  " + sNullToEmpty(rs1("phrase"))
+                        PlanPhrase = PlanPhrase + "  " + sNullToEmpty(rs1("phrase"))
                     End If
                 End While
                 rs1.Close()
-                If Planctr <> "" Then
+                If PlanPhrase <> "" Then
                     If PlanStr = "" Then
-                        PlanStr = PlanStr & Planctr
+                        PlanStr = PlanStr & PlanPhrase
                     Else
-                        PlanStr = PlanStr & "\par " & Planctr
+                        PlanStr = PlanStr & "\par " & PlanPhrase
                     End If
                 End If
 
@@ -281,8 +282,8 @@ Partial Public Class Summary
             End If
 
             If cbIncludeObjective.Checked Then
-                sqlSubjective = "select phrase from phys_exam_custom a, custom_screens b Where a.visit_id = " & vid & " and a.screen_id = b.screen_id and a.button_id = b.button_id and b.category = '" & "Objective" & "'"
-                rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection2, CommandType.Text, sqlSubjective)
+                sqlVisitDetail = "select phrase from phys_exam_custom a, custom_screens b Where a.visit_id = " & vid & " and a.screen_id = b.screen_id and a.button_id = b.button_id and b.category = '" & "Objective" & "'"
+                rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection2, CommandType.Text, sqlVisitDetail)
                 While rs1.Read
                     If ObjectivePhrase = "" Then
                         ObjectivePhrase = ObjectivePhrase + sNullToEmpty(rs1("phrase"))
@@ -301,8 +302,29 @@ Partial Public Class Summary
 
                 ' Only areas with no prior_subluxation are listed. With gUseJointDysfunction on,
                 ' the label becomes "Joint Dysfunctions: ".
-                sqlSubjective = "select b.area from phys_exam_subluxation a, subluxation_areas b Where a.visit_id = " & vid & " and a.prior_subluxation is null and b.subluxation_area_id = a.subluxation_area_id "
-                rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection2, CommandType.Text, sqlSubjective)
+                sqlVisitDetail = "select b.area from phys_exam_subluxation a, subluxation_areas b Where a.visit_id = " & vid & " and a.prior_subluxation is null and b.subluxation_area_id = a.subluxation_area_id "
+                rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection2, CommandType.Text, sqlVisitDetail)
+                Do While rs1.Read
+                    If SubluxationStr = "" Then
+                        SubluxationStr = SubluxationStr & sNullToEmpty(rs1("area"))
+                    Else
+                        SubluxationStr = SubluxationStr & ",  " & sNullToEmpty(rs1("area"))
+                    End If
+                Loop
+                rs1.Close()
+                If SubluxationStr <> "" Then
+                    Dim Heading As String = "Subluxation Complexes: "
+                    If gUseJointDysfunction Then
+                        Heading = "Joint Dysfunctions: "
+                    End If
+                    ObjectiveStr = ObjectiveStr & "\par " & Heading & SubluxationStr
+                End If
+                Me.fgHistory(cr.Index, "colObjective") = "{\rtf1 " & ObjectiveStr & " }"
+
+                ' Area names come from subluxation_areas here as well, matched on
+                ' fixation_area_id.
+                sqlVisitDetail = "select b.area from phys_exam_fixation a, subluxation_areas b Where a.visit_id = " & vid & " and a.prior_fixation is null and b.subluxation_area_id = a.fixation_area_id "
+                rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection2, CommandType.Text, sqlVisitDetail)
                 Do While rs1.Read
                     If FixationStr = "" Then
                         FixationStr = FixationStr & sNullToEmpty(rs1("area"))
@@ -312,32 +334,11 @@ Partial Public Class Summary
                 Loop
                 rs1.Close()
                 If FixationStr <> "" Then
-                    Dim S1 As String = "Subluxation Complexes: "
+                    Dim Heading As String = "Fixations: "
                     If gUseJointDysfunction Then
-                        S1 = "Joint Dysfunctions: "
+                        Heading = "Joint Dysfunctions: "
                     End If
-                    ObjectiveStr = ObjectiveStr & "\par " & S1 & FixationStr
-                End If
-                Me.fgHistory(cr.Index, "colObjective") = "{\rtf1 " & ObjectiveStr & " }"
-
-                ' Area names come from subluxation_areas here as well, matched on
-                ' fixation_area_id.
-                sqlSubjective = "select b.area from phys_exam_fixation a, subluxation_areas b Where a.visit_id = " & vid & " and a.prior_fixation is null and b.subluxation_area_id = a.fixation_area_id "
-                rs1 = dbHelper.ExecuteReader(swglobals.gDBConnection2, CommandType.Text, sqlSubjective)
-                Do While rs1.Read
-                    If PatternTest = "" Then
-                        PatternTest = PatternTest & sNullToEmpty(rs1("area"))
-                    Else
-                        PatternTest = PatternTest & ",  " & sNullToEmpty(rs1("area"))
-                    End If
-                Loop
-                rs1.Close()
-                If PatternTest <> "" Then
-                    Dim S1 As String = "Fixations: "
-                    If gUseJointDysfunction Then
-                        S1 = "Joint Dysfunctions: "
-                    End If
-                    ObjectiveStr = ObjectiveStr & "\par " & S1 & PatternTest
+                    ObjectiveStr = ObjectiveStr & "\par " & Heading & FixationStr
                 End If
                 ' This replaces the value written above, now with the fixation line included.
                 Me.fgHistory(cr.Index, "colObjective") = "{\rtf1 " & ObjectiveStr & " }"
@@ -383,9 +384,7 @@ Partial Public Class Summary
     ''' empty list appends nothing.
     ''' </summary>
     Private Sub BuildSubjective(ByVal VisitId As String, ByRef Subjective As String, ByRef Assessment As String)
-        Dim rs As SqlDataReader
-        Dim Complaints As New ArrayList
-        Complaints = PatientComplaintsPopulate(VisitId)
+        Dim Complaints As ArrayList = PatientComplaintsPopulate(VisitId)
         Dim Complaint As structPatientCompliants
         For i As Integer = 0 To Complaints.Count - 1
             Complaint = CType(Complaints(i), structPatientCompliants)
@@ -407,7 +406,6 @@ Partial Public Class Summary
                 ' paragraph.
                 Subjective &= " \par " & Replace(Complaint.FullText, vbCrLf, " ", 1, -1, CompareMethod.Text)
             End If
-            spacer = " "
             ' The assessment entry reuses the complaint's number, so the numbers can skip. For
             ' example, if only complaints 1 and 3 have an assessment, the assessment shows "1."
             ' and "3.".
