@@ -9,7 +9,7 @@ Partial Public Class Summary
         ' builds the list of daily treatments for the visit as rtf text, one line per treatment area
         Dim sql As String
         Dim Reader As SqlDataReader
-        Dim TreatmentDesciption As String
+        Dim TabPadding As String
 
         ' "order by 2" sorts by area, the second selected column.
         sql = "select daily_id, area, area_location, treatment_details, b.description, b.treatment_id " & _
@@ -29,19 +29,19 @@ Partial Public Class Summary
                 Treatments = Treatments & " \par " & sNullToEmpty(Reader("area"))
             End If
 
-            TreatmentDesciption = "" & vbTab
+            TabPadding = vbTab
             ' Areas shorter than 5 characters get a second tab so the location column lines
             ' up.
-            If Len(sNullToEmpty(Reader("area"))) < 5 Then TreatmentDesciption = "" & vbTab & vbTab
+            If Len(sNullToEmpty(Reader("area"))) < 5 Then TabPadding = vbTab & vbTab
 
-            Treatments = Treatments & TreatmentDesciption & sNullToEmpty(Reader("area_location"))
+            Treatments = Treatments & TabPadding & sNullToEmpty(Reader("area_location"))
 
-            TreatmentDesciption = "" & vbTab
+            TabPadding = vbTab
             ' An empty location or "Left"/"Right" gets two tabs so the description column
             ' lines up.
-            If sNullToEmpty(Reader("area_location")) = "" Then TreatmentDesciption = "" & vbTab & vbTab Else If sNullToEmpty(Reader("area_location")) = "Left" Or sNullToEmpty(Reader("area_location")) = "Right" Then TreatmentDesciption = "" & vbTab & vbTab
+            If sNullToEmpty(Reader("area_location")) = "" Then TabPadding = vbTab & vbTab Else If sNullToEmpty(Reader("area_location")) = "Left" Or sNullToEmpty(Reader("area_location")) = "Right" Then TabPadding = vbTab & vbTab
 
-            Treatments = Treatments & TreatmentDesciption & sNullToEmpty(Reader("description"))
+            Treatments = Treatments & TabPadding & sNullToEmpty(Reader("description"))
             ' Details go on their own line, indented four tabs to sit under the description.
             If Not sNullToEmpty(Reader("treatment_details")) = "" Then Treatments = Treatments & " \par " & vbTab & vbTab & vbTab & vbTab & sNullToEmpty(Reader("treatment_details"))
         Loop
@@ -66,18 +66,18 @@ Partial Public Class Summary
         Dim sDiagnosticId As String = ""
 
         sqlPlan = "select a.treatment_id, description, a.freq_count, a.freq_time, a.freq_duration, a.freq, a.freq_duration_span, " & _
-                   "a.diagnostic_id, a.purpose from phys_exam_treatments a, treatments b where a.visit_id = " & VisitId.ToString() & _
+                   "a.diagnostic_id, a.purpose from phys_exam_treatments a, treatments b where a.visit_id = " & VisitId & _
                    " and a.treatment_id = b.treatment_id order by 2"
 
         Dim ReaderPlan As SqlDataReader = dbHelper.ExecuteReader(gDBConnection3, CommandType.Text, sqlPlan)
 
         While ReaderPlan.Read()
 
-            Dim nCurDisgnosticCode As Integer = intNullToEmpty(ReaderPlan("diagnostic_id"))
+            Dim nCurDiagnosticId As Integer = intNullToEmpty(ReaderPlan("diagnostic_id"))
 
             ' A diagnostic id of 0 or null is passed on as an empty string.
-            If nCurDisgnosticCode > 0 Then
-                sDiagnosticId = nCurDisgnosticCode.ToString
+            If nCurDiagnosticId > 0 Then
+                sDiagnosticId = nCurDiagnosticId.ToString
             Else
                 sDiagnosticId = ""
             End If
@@ -110,7 +110,7 @@ Partial Public Class Summary
         ReaderPlan.Close()
 
 
-        sqlPlan = "select objectiveplan, plan_goals, plan_comments from soap2 where visit_id = " & VisitId.ToString()
+        sqlPlan = "select objectiveplan, plan_goals, plan_comments from soap2 where visit_id = " & VisitId
 
         ReaderPlan = dbHelper.ExecuteReader(gDBConnection3, CommandType.Text, sqlPlan)
 
@@ -143,9 +143,7 @@ Partial Public Class Summary
         Dim i As Integer
         Dim Reader As SqlDataReader
         Dim SOAPList As String
-        Dim SOAPHdr As String = ""
-        Dim SOAPText As String = ""
-        SOAPList = "select * from soap where visit_id = " & VisitId.ToString
+        SOAPList = "select * from soap where visit_id = " & VisitId
 
         'loop through the soap answers and find matching forms.  If there is a form, read the
         'contents of the form.  If the content is not null, populate the string used to add to 
@@ -178,13 +176,11 @@ Partial Public Class Summary
         Dim i As Integer
         Dim Reader As SqlDataReader
         Dim SOAPList As String
-        Dim SOAPHdr As String = ""
-        Dim SOAPText As String = ""
 
         ' This gives the same output as BuildObjective1 but runs one query per binding, so it
         ' makes SOAPBinds.Count round trips.
         For i = 0 To SOAPBinds.Count - 1
-            SOAPList = "select " & SOAPBinds(i).ToString & " from soap where visit_id = " & VisitId.ToString
+            SOAPList = "select " & SOAPBinds(i).ToString & " from soap where visit_id = " & VisitId
             Reader = dbHelper.ExecuteReader(gDBConnection2, CommandType.Text, SOAPList)
             If Reader.Read() Then
                 If sNullToEmpty(Reader(SOAPBinds(i).ToString)) <> "" Then
@@ -236,7 +232,7 @@ Partial Public Class Summary
 
     Private Function GetDisplayHeight(ByVal sRTF As String, ByVal iColWidth As Integer) As Integer
         Dim rtb As New RichTextBox
-        Dim textHeight As Integer
+        Dim lastCharIndex As Integer
         Dim iNumberOfLines As Integer, iMaxformattedTextHeight As Integer
 
         With rtb
@@ -245,24 +241,24 @@ Partial Public Class Summary
             .Rtf = sRTF
 
             'final char position
-            textHeight = .TextLength - 1
+            lastCharIndex = .TextLength - 1
 
             'necessary for GetPositionFromCharIndex
             'see MSDN documentation
             .SelectionLength = 0
 
             'get line # where last char is at
-            iNumberOfLines = .GetLineFromCharIndex(textHeight)
+            iNumberOfLines = .GetLineFromCharIndex(lastCharIndex)
             iMaxformattedTextHeight = 0
 
             If .TextLength > 0 Then
-                Do While textHeight >= 0 And iNumberOfLines = .GetLineFromCharIndex(textHeight)
-                    .[Select](textHeight, 1)
+                Do While lastCharIndex >= 0 And iNumberOfLines = .GetLineFromCharIndex(lastCharIndex)
+                    .[Select](lastCharIndex, 1)
                     iMaxformattedTextHeight = Math.Max(iMaxformattedTextHeight, _
-                                                       .GetPositionFromCharIndex(textHeight).Y + _
+                                                       .GetPositionFromCharIndex(lastCharIndex).Y + _
                                                        .SelectionFont.Height + 1)
 
-                    textHeight -= 1
+                    lastCharIndex -= 1
                 Loop
 
                 iNumberOfLines = .GetLineFromCharIndex(.TextLength) + 1
@@ -305,30 +301,30 @@ Partial Public Class Summary
     End Sub
 
     Private Sub PopulateComplaints()
-        Dim aryList As New ArrayList
+        Dim Complaints As ArrayList
         Dim i As Integer
         Dim Rw As C1.Win.C1FlexGrid.Row
-        Dim cmPointer As Melralin.Solutions.globals.swglobals.structPatientCompliants
+        Dim Complaint As Melralin.Solutions.globals.swglobals.structPatientCompliants
 
         ' Row 0 is the header and is kept. Row i + 1 below holds list entry i.
         fgComplaints.Rows.RemoveRange(1, fgComplaints.Rows.Count - 1)
         _Complaints.Clear()
-        aryList = PatientComplaintsPopulate(PatientId, CaseId, VisitId)
+        Complaints = PatientComplaintsPopulate(PatientId, CaseId, VisitId)
 
-        For i = 0 To aryList.Count - 1
-            cmPointer = CType(aryList(i), Melralin.Solutions.globals.swglobals.structPatientCompliants)
+        For i = 0 To Complaints.Count - 1
+            Complaint = CType(Complaints(i), Melralin.Solutions.globals.swglobals.structPatientCompliants)
             Rw = fgComplaints.Rows.Add
             Rw.Height = 60
             Dim cr As C1.Win.C1FlexGrid.CellRange = fgComplaints.GetCellRange(i + 1, 0)
 
             ' A recorded assessment for today takes priority over severity and pain level. Any
             ' value other than Better, Same or Worse shows CornflowerBlue.
-            If Not cmPointer.AssessmentToday = "" Then
-                If cmPointer.AssessmentToday = "Better" Then
+            If Not Complaint.AssessmentToday = "" Then
+                If Complaint.AssessmentToday = "Better" Then
                     cr.StyleNew.BackColor = gCheckedColor1
-                ElseIf cmPointer.AssessmentToday = "Same" Then
+                ElseIf Complaint.AssessmentToday = "Same" Then
                     cr.StyleNew.BackColor = gCheckedColor2
-                ElseIf cmPointer.AssessmentToday = "Worse" Then
+                ElseIf Complaint.AssessmentToday = "Worse" Then
                     cr.StyleNew.BackColor = gCheckedColor3
                 Else
                     cr.StyleNew.BackColor = Color.CornflowerBlue
@@ -337,11 +333,11 @@ Partial Public Class Summary
                 ' The branches are tested in order, so the first match wins. Pain levels are
                 ' compared as the exact strings "0" to "10"; any other value, such as "3.5" or
                 ' "", falls through to CornflowerBlue unless the severity matches.
-                If cmPointer.Severity = "Mild" Or cmPointer.PainLevel = "0" Or cmPointer.PainLevel = "1" Or cmPointer.PainLevel = "2" Or cmPointer.PainLevel = "3" Then
+                If Complaint.Severity = "Mild" Or Complaint.PainLevel = "0" Or Complaint.PainLevel = "1" Or Complaint.PainLevel = "2" Or Complaint.PainLevel = "3" Then
                     cr.StyleNew.BackColor = gCheckedColor1
-                ElseIf cmPointer.Severity = "Moderate" Or cmPointer.Severity = "Mild to Moderate" Or cmPointer.PainLevel = "4" Or cmPointer.PainLevel = "5" Or cmPointer.PainLevel = "6" Or cmPointer.PainLevel = "7" Then
+                ElseIf Complaint.Severity = "Moderate" Or Complaint.Severity = "Mild to Moderate" Or Complaint.PainLevel = "4" Or Complaint.PainLevel = "5" Or Complaint.PainLevel = "6" Or Complaint.PainLevel = "7" Then
                     cr.StyleNew.BackColor = gCheckedColor2
-                ElseIf cmPointer.Severity = "Severe" Or cmPointer.Severity = "Moderate to Severe" Or cmPointer.PainLevel = "8" Or cmPointer.PainLevel = "9" Or cmPointer.PainLevel = "10" Then
+                ElseIf Complaint.Severity = "Severe" Or Complaint.Severity = "Moderate to Severe" Or Complaint.PainLevel = "8" Or Complaint.PainLevel = "9" Or Complaint.PainLevel = "10" Then
                     cr.StyleNew.BackColor = gCheckedColor3
                 Else
                     cr.StyleNew.BackColor = Color.CornflowerBlue
@@ -349,8 +345,8 @@ Partial Public Class Summary
             End If
 
             ' _Complaints is emptied with the grid above, so it lines up with the grid rows.
-            _Complaints.Add(cmPointer.ComplaintArea)
-            fgComplaints(i + 1, 1) = (i + 1).ToString & ". " & cmPointer.ComplaintArea & vbCrLf & cmPointer.FullText
+            _Complaints.Add(Complaint.ComplaintArea)
+            fgComplaints(i + 1, 1) = (i + 1).ToString & ". " & Complaint.ComplaintArea & vbCrLf & Complaint.FullText
         Next
     End Sub
 
@@ -453,7 +449,7 @@ Partial Public Class Summary
                     " and visit_id = " & VisitId.ToString
             Try
                 dbHelper.ExecuteNonQuery(gDBConnection1, CommandType.Text, sql)
-            Catch rrr As Exception
+            Catch ex As Exception
                 ' A failed type update is only reported, and the visit still opens.
                 MessageBox.Show("There was a problem updating visit type.")
             End Try
@@ -509,7 +505,7 @@ Partial Public Class Summary
             dbHelper.ExecuteNonQuery(gDBConnection1, CommandType.Text, sql)
             ' The audit row is written only if the update above did not throw.
             Call AuditInsert(201, PatientId, CaseId, gLastCopyVisitId, "Create Visit - SUMM Copy", Today.ToShortDateString, "visits", "", "C")
-        Catch x As Exception
+        Catch ex As Exception
             MessageBox.Show("There was a problem trying to copying a visit.")
         End Try
 
