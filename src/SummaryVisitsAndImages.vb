@@ -7,7 +7,6 @@ Partial Public Class Summary
 
 	Private Function ExistsAnyVisit(ByVal patientId As String, ByVal caseId As String, ByVal visitDate As String , ByRef visitId As Integer, ByRef FromKiosk As String) As Boolean
 		Dim dr As SqlClient.SqlDataReader
-		Dim lError as String = ""
 		Dim strSelect As String = " declare @nVisitId int, @sFromKiosk varchar(3) "
 		strSelect += " if exists (select * from visits where patient_id = " & patientId & " and case_id = " & caseId & " and visit_date <= '" & Replace(visitDate, "'", "''") & "') begin"
 		' With the order by below, rowcount 1 keeps the highest visit_id when several visits share
@@ -60,7 +59,7 @@ Partial Public Class Summary
 				Exit Sub
 			End If
 
-			Globals.swglobals.gnCurrentVisitId = VisitId
+			swglobals.gnCurrentVisitId = VisitId
 		Else
 			swglobals.gnCurrentVisitId = VisitId
 
@@ -104,7 +103,7 @@ Partial Public Class Summary
 
 		' A wfid still 0 here opens workflow 2. Origin 2 reaches the exam defaults only when a
 		' wfid is already set, and then falls back to 1.
-		If wfid = 0 Or wfid = 0 Then
+		If wfid = 0 Then
 			wfid = 2
 		ElseIf Origin = 2 Then
 			wfid = 1
@@ -124,8 +123,6 @@ Partial Public Class Summary
 	Private Function InsertNewVisit(ByRef VisitId As Integer, ByVal Origin As Integer, ByVal ExamVisitTypeId As Int32, ByVal VisitDate As String) As Boolean
         Dim sVisitType As String, nNewVisitId As Integer
 		Dim lSQL As String
-		Dim logRecord As DateTime
-        Dim lError As String
 
         If Origin = 1 Then
             sVisitType = "2"
@@ -182,10 +179,9 @@ Partial Public Class Summary
 		End Try
 	End Sub
 
-	Private Sub C1FlexGrid1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles fgImages.Click
-		Dim lError, lSql As String
-		Dim arr() As String
-		Dim i As Int16
+	Private Sub fgImages_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles fgImages.Click
+		Dim lSql As String
+		Dim fields() As String
 		Dim cIm As Image
 		Dim sVisitDesc As String = ""
 		Dim dr As SqlClient.SqlDataReader
@@ -196,20 +192,20 @@ Partial Public Class Summary
 		End If
 
 		'get user data from col
-		Dim strData() As Char = "~".ToCharArray
+		Dim separator() As Char = "~".ToCharArray
 		'get image if it exists
 		cIm = fgImages.GetCellImage(_row.Index, fgImages.MouseCol)
-		arr = CType(fgImages.Cols(fgImages.MouseCol).UserData, String).Split(strData)
+		fields = CType(fgImages.Cols(fgImages.MouseCol).UserData, String).Split(separator)
 
-		If arr(2) = "Y" Then
-			If arr(4) = "" = False Or CType(arr(5), Integer) > 0 Then
+		If fields(2) = "Y" Then
+			If fields(4) <> "" Or CType(fields(5), Integer) > 0 Then
 				If MessageBox.Show("Would you like to open the associated narrative?", "Validation?", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
 					' A narrative file path takes priority over the visit's xray_desc.
-					If arr(4) = "" = False Then
-						swglobals.OpenWithDefaultProgram(arr(4))
-					ElseIf CType(arr(5), Integer) > 0 Then
+					If fields(4) <> "" Then
+						swglobals.OpenWithDefaultProgram(fields(4))
+					ElseIf CType(fields(5), Integer) > 0 Then
 						sVisitDesc = ""
-						lSql += " select xray_desc from visits where visit_id=" & arr(5)
+						lSql += " select xray_desc from visits where visit_id=" & fields(5)
 						dr = dbHelper.ExecuteReader(swglobals.gDBConnection1, CommandType.Text, lSql)
 						While dr.Read()
 							sVisitDesc = swglobals.sNullToEmpty(dr(0))
@@ -224,22 +220,22 @@ Partial Public Class Summary
 			End If
 			' With use_default_program "Y" the file, where it exists, opens in its default program,
 			' whether or not a narrative was shown.
-			If IO.File.Exists(arr(3)) Then swglobals.OpenWithDefaultProgram(arr(3))
+			If IO.File.Exists(fields(3)) Then swglobals.OpenWithDefaultProgram(fields(3))
 		Else
-			If cIm Is Nothing = False Then
+			If cIm IsNot Nothing Then
 				' display programed images
 				Dim PatientImages As patient.PatientImagesMockup
-				PatientImages = New patient.PatientImagesMockup(PatientId, arr(0), cIm, arr(4), CType(arr(5), Integer))
+				PatientImages = New patient.PatientImagesMockup(PatientId, fields(0), cIm, fields(4), CType(fields(5), Integer))
 				swglobals.CenterWindowInTab(PatientImages)
 				PatientImages.Show()
 			Else
-				If arr(4) = "" = False Or CType(arr(5), Integer) > 0 Then
+				If fields(4) <> "" Or CType(fields(5), Integer) > 0 Then
 					If MessageBox.Show("Would you like to open the associated narrative?", "Validation?", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
-						If arr(4) = "" = False Then
-							swglobals.OpenWithDefaultProgram(arr(4))
-						ElseIf CType(arr(5), Integer) > 0 Then
+						If fields(4) <> "" Then
+							swglobals.OpenWithDefaultProgram(fields(4))
+						ElseIf CType(fields(5), Integer) > 0 Then
 							sVisitDesc = ""
-							lSql += " select xray_desc from visits where visit_id=" & arr(5)
+							lSql += " select xray_desc from visits where visit_id=" & fields(5)
 							dr = dbHelper.ExecuteReader(swglobals.gDBConnection1, CommandType.Text, lSql)
 							While dr.Read()
 								sVisitDesc = swglobals.sNullToEmpty(dr(0))
@@ -253,13 +249,13 @@ Partial Public Class Summary
 					End If
 				End If
 				' A "Can't Load" cell keeps the image id in field 0 and has no file to open.
-				If IO.File.Exists(arr(0)) Then swglobals.OpenWithDefaultProgram(arr(0))
+				If IO.File.Exists(fields(0)) Then swglobals.OpenWithDefaultProgram(fields(0))
 			End If
 		End If
 	End Sub
 
 	Private Sub GetImagesForDisplay()
-		Dim sIKey, ext, dir, sPath, sTypeDesc, fileName As String
+		Dim ext, dir, sPath As String
 		Dim dr As SqlClient.SqlDataReader
 		Dim sSql As String
 		Dim stream As IO.FileStream
@@ -291,7 +287,7 @@ Partial Public Class Summary
 				' Takes the last three characters only, so "scan.jpeg" gives "peg" and falls to
 				' the text cell below.
 				ext = sPath.Substring(sPath.Length - 3, 3).ToLower
-				If IO.Directory.Exists(sPath.Substring(0, sPath.LastIndexOf("\"))) Then
+				If IO.Directory.Exists(dir) Then
 					If IO.File.Exists(sPath) Then
 						If ext = "bmp" Or ext = "jpg" Or ext = "gif" Or ext = "tif" Then
 							Try
@@ -300,27 +296,27 @@ Partial Public Class Summary
 
 								' The grid keeps a clone; the decoded image and its stream are
 								' released right after.
-								fgImages.SetCellImage(_row.Index, _col.Index, (CType(iImage.Clone, Image)))
+								fgImages.SetCellImage(_row.Index, _col.Index, CType(iImage.Clone, Image))
 								stream.Close()
 
-								If iImage Is Nothing = False Then
+								If iImage IsNot Nothing Then
 									iImage.Dispose()
 									iImage = Nothing
 								End If
 
-								If stream Is Nothing = False Then
+								If stream IsNot Nothing Then
 									stream.Dispose()
 									stream = Nothing
 								End If
 
 								' Same test the click handler uses to offer a narrative, so the
 								' border marks cells that have one.
-								If sNarrativeName = "" = False Or nVisitId <> 0 Then
+								If sNarrativeName <> "" Or nVisitId <> 0 Then
 									Dim cellrg As C1.Win.C1FlexGrid.CellRange = fgImages.GetCellRange(_row.Index, _col.Index)
 									cellrg.Style = fgImages.Styles("Border")
 								End If
 							Catch exc As Exception
-								If stream Is Nothing = False Then stream.Dispose() : stream = Nothing
+								If stream IsNot Nothing Then stream.Dispose() : stream = Nothing
 								MsgBox(exc.ToString)
 							End Try
 						Else
@@ -357,7 +353,7 @@ Partial Public Class Summary
 
 		For Each c In fgImages.Cols
 			cIm = fgImages.GetCellImage(_row.Index, c.Index)
-			If cIm Is Nothing = False Then
+			If cIm IsNot Nothing Then
 				' Disposes every thumbnail in the image row; text cells return Nothing and are
 				' skipped.
 				cIm.Dispose()
@@ -368,7 +364,7 @@ Partial Public Class Summary
 	End Sub
 
 	Private Sub fgImages_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles fgImages.MouseMove
-		Dim arr() As String
+		Dim fields() As String
 
 		If fgImages.MouseCol = -1 Then
 			Exit Sub
@@ -376,15 +372,15 @@ Partial Public Class Summary
 
 		Try
 			'get user data from col
-			Dim strData() As Char = "~".ToCharArray
-			arr = CType(fgImages.Cols(fgImages.MouseCol).UserData, String).Split(strData)
+			Dim separator() As Char = "~".ToCharArray
+			fields = CType(fgImages.Cols(fgImages.MouseCol).UserData, String).Split(separator)
 
 			Dim strDesc As String
-			If arr(1) = "" Then
+			If fields(1) = "" Then
 				ToolTip1.SetToolTip(fgImages, "")
 				Exit Sub
 			End If
-			strDesc = arr(1)
+			strDesc = fields(1)
 			' Sets the tooltip only when the text changes, so moving within one column does not
 			' reset it.
 			If strDesc <> ToolTip1.GetToolTip(fgImages) Then
@@ -398,7 +394,7 @@ Partial Public Class Summary
 		Dim i As Int32
 		Dim drData, drComplaint As SqlClient.SqlDataReader
 		Dim sSQL As String
-		Dim nColumn, nRow As Int32
+		Dim nColumn As Int32
         Dim lComplaint As String
 		Dim cr As C1.Win.C1FlexGrid.Row
 
@@ -442,7 +438,6 @@ Partial Public Class Summary
 				nColumn += 1
 			End If
 			drComplaint.Close()
-			nRow += 1
 		Loop
 		drData.Close()
 		fgGraphComplaintAreas.Item(5, 0) = "Overall Pain"
@@ -461,8 +456,7 @@ Partial Public Class Summary
 
 		For Each cr In fgGraphComplaintAreas.Rows
 			' Rows with nothing in column 0 are hidden, so unused complaint rows take no space.
-			If cr.Item(0) <> "" Then
-			Else
+			If cr.Item(0) = "" Then
 				fgGraphComplaintAreas.Rows(cr.Index).Visible = False
 			End If
 		Next cr

@@ -84,7 +84,7 @@ Public Class ImagesTests
     Public Sub ClickingAThumbnailOpensItsViewer()
         Dim grid = OpenWithImages()
         Hover(grid, 1)
-        CallPrivate(grid.FindForm, "C1FlexGrid1_Click", grid, EventArgs.Empty)
+        CallPrivate(grid.FindForm, "fgImages_Click", grid, EventArgs.Empty)
         Dim viewer = OpenForms(Of PatientImagesMockup).Single
         Assert.Equal(New Size(40, 30), Ui(Function() viewer.picImage.Image.Size))
         Assert.Equal("Image 2", viewer.Text)
@@ -122,7 +122,7 @@ Public Class ImagesTests
         For Each col In {2, 1, 3}
             If col < 3 Then AnswerMessageBox("Yes")
             Hover(grid, col)
-            CallPrivate(grid.FindForm, "C1FlexGrid1_Click", grid, EventArgs.Empty)
+            CallPrivate(grid.FindForm, "fgImages_Click", grid, EventArgs.Empty)
         Next
         Assert.StartsWith("Lumbar series (AP/lateral)", OpenForms(Of AssociatedNote).Single.txtNote.Text)
         Dim opened As String() = {}
