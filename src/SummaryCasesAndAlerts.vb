@@ -39,6 +39,7 @@ Partial Public Class Summary
         Dim bSelected As Boolean
         Dim InitialDesc As String
         Dim UserDesc As String
+        Dim CaseLabel As String
         Dim dataReader As SqlDataReader
 
         sSQL = "select a.case_id, a.provider_id, b.description case_desc, case_description, start_visit_count_at, min(d.visit_date) visit_date, max(d.visit_date) max_date, count(*) cnt, visit_count_start_dt " & _
@@ -82,24 +83,24 @@ Partial Public Class Summary
             End If
             'Use User Description if available
             If UserDesc <> "" Then
-                sSQL = UserDesc
+                CaseLabel = UserDesc
             Else
-                sSQL = InitialDesc
+                CaseLabel = InitialDesc
             End If
             ' A null date equals the empty Date literal and is left out of the label, which then
             ' reads as the description plus "Last" and "First" parts.
             If dtNullToEmpty(dataReader("max_date")) <> #12:00:00 AM# Then
 
-                sSQL += ",  Last: " & CType(dataReader("max_date"), Date).ToShortDateString
+                CaseLabel += ",  Last: " & CType(dataReader("max_date"), Date).ToShortDateString
             End If
 
             If dtNullToEmpty(dataReader("visit_date")) <> #12:00:00 AM# Then
-                sSQL += ",  First: " & CType(dataReader("visit_date"), Date).ToShortDateString
+                CaseLabel += ",  First: " & CType(dataReader("visit_date"), Date).ToShortDateString
             End If
 
             ' After a scheduler launch, later calls add no combo items but still append to the
             ' parallel lists.
-            If Not loadedFromScheduler Then cmbCases.Items.Add(sSQL)
+            If Not loadedFromScheduler Then cmbCases.Items.Add(CaseLabel)
 
             ' A preset CaseId picks its row. Otherwise the first row is chosen, which is the
             ' highest case id because of the order by.
@@ -232,8 +233,8 @@ Partial Public Class Summary
         If AlertIds.Count > 0 Then
             While Counter < AlertIds.Count
                 ' Each alert opens its own non-modal viewer, so several can be open at once.
-                Dim Obj As New AlertViewer(PatientId, AlertIds(Counter), 1)
-                Obj.Show()
+                Dim Viewer As New AlertViewer(PatientId, AlertIds(Counter), 1)
+                Viewer.Show()
                 Counter += 1
             End While
         End If
@@ -243,16 +244,14 @@ Partial Public Class Summary
         Counter = 0
         If AlertIdsCase.Count > 0 Then
             While Counter < AlertIdsCase.Count
-                Dim Obj As New AlertViewer(PatientId, AlertIdsCase(Counter), 1)
-                Obj.Show()
+                Dim Viewer As New AlertViewer(PatientId, AlertIdsCase(Counter), 1)
+                Viewer.Show()
                 Counter += 1
             End While
         End If
     End Sub
     Private Sub GetAlerts(ByVal PatientId As Integer, ByRef AlertIds As ArrayList, ByVal Show As Integer, ByVal AlertType As Integer)
         Dim sSQL As String
-        Dim ShowList As String
-        Dim Counter As Integer
 
         Dim drAlert As SqlDataReader
         Dim drCount As SqlDataReader
@@ -266,10 +265,7 @@ Partial Public Class Summary
         sDelimiter(0) = ","c
 
 
-        If Show = 1 Then ShowList = "Patient Selected" Else ShowList = "Visit Started"
-
         'patient alerts
-        Counter = 0
         ' Type 1 takes positive alert types shown on patient selection. Any other type takes
         ' negative alert types whatever their show_when.
         If AlertType = 1 Then
@@ -319,7 +315,6 @@ Partial Public Class Summary
                     AlertIds.Add(drAlert("alert_id"))
                 End If
             End If
-            Counter += 1
         End While
         drAlert.Close()
 
@@ -398,7 +393,6 @@ Partial Public Class Summary
                     AlertIds.Add(drAlert("alert_id") * -1)
                 End If
             End If
-            Counter += 1
         End While
         drAlert.Close()
     End Sub
@@ -408,7 +402,6 @@ Partial Public Class Summary
     End Sub
 
     Private Sub LoadSubluxationAreas()
-        Dim iCounter As Integer = 1
         Dim dr As SqlDataReader
         Dim oRow As C1.Win.C1FlexGrid.Row
         Dim sSQL As String
@@ -475,8 +468,6 @@ Partial Public Class Summary
                 Else
                     oRow.Style = fgSubluxation.Styles("Prior")
                 End If
-
-                iCounter += 1
             End While
             dr.Close()
 
