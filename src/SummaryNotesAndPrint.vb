@@ -23,8 +23,7 @@ Partial Public Class Summary
         End If
         dr.Close()
         ' Origin 1 loads only the doctor notes and skips the patient's note list.
-        If Origin = 1 Then
-        Else
+        If Origin <> 1 Then
             ' Newest notes come first because of the order on create_dt. Each note becomes a
             ' bold date and description heading followed by its text.
             SQL = "select converted_notes, a.create_dt, b.description, c.name, a.screen_part_id from notes a, screen_part b, screens c where a.patient_id = " & gnCurrentPatientId.ToString & " and a.screen_part_id = b.screen_part_id and a.screen_id = c.screen_id order by 2 desc"
@@ -91,13 +90,13 @@ Partial Public Class Summary
 
     Private Sub LoadSummary2Dates()
         Dim dr As SqlDataReader
-        Dim s As String
+        Dim sSQL As String
 
         ' The plan date is looked up only when a plan is shown. Otherwise lblPlanDate keeps
         ' its current text.
         If rtbPlan.Text <> "" Then
-            s = "select max(visit_date) from visits a, soap2 b where a.visit_id = b.visit_id and b.objectiveplan = 'Change Plan' and patient_id = " & gnCurrentPatientId.ToString & " and case_id = " & Convert.ToInt32(txtCaseId.Text).ToString
-            dr = ExecuteReader(gDBConnection1, CommandType.Text, s)
+            sSQL = "select max(visit_date) from visits a, soap2 b where a.visit_id = b.visit_id and b.objectiveplan = 'Change Plan' and patient_id = " & gnCurrentPatientId.ToString & " and case_id = " & Convert.ToInt32(txtCaseId.Text).ToString
+            dr = ExecuteReader(gDBConnection1, CommandType.Text, sSQL)
             If dr.Read Then
                 If Not dr.IsDBNull(0) Then
                     lblPlanDate.Text = dtNullToEmpty(dr.Item(0)).ToShortDateString
@@ -111,11 +110,11 @@ Partial Public Class Summary
         End If
 
         If txtXRayDesc.Text <> "" Then
-            s = "select visit_date from visits where visit_id = "
+            sSQL = "select visit_date from visits where visit_id = "
             ' The x-ray date comes from the visit with the highest visit_id that has an x-ray
             ' description, not from the latest visit_date.
-            s = s & "(select max(visit_id) from visits where patient_id = " & Convert.ToInt32(txtPatientId.Text).ToString & " and case_id = " & Convert.ToInt32(txtCaseId.Text).ToString & " and xray_desc is not null and xray_desc != '')"
-            dr = ExecuteReader(gDBConnection1, CommandType.Text, s)
+            sSQL = sSQL & "(select max(visit_id) from visits where patient_id = " & Convert.ToInt32(txtPatientId.Text).ToString & " and case_id = " & Convert.ToInt32(txtCaseId.Text).ToString & " and xray_desc is not null and xray_desc != '')"
+            dr = ExecuteReader(gDBConnection1, CommandType.Text, sSQL)
             If dr.Read Then
                 If Not dr.IsDBNull(0) Then
                     lblXrayDate.Text = dtNullToEmpty(dr.Item(0)).ToShortDateString
@@ -128,17 +127,17 @@ Partial Public Class Summary
             dr.Close()
         End If
 
-        s = "select medical_history_pre, medical_history_post from cases where patient_id = " & PatientId.ToString & " and case_id = " & CaseId.ToString
+        sSQL = "select medical_history_pre, medical_history_post from cases where patient_id = " & PatientId.ToString & " and case_id = " & CaseId.ToString
         Try
-            dr = ExecuteReader(gDBConnection1, CommandType.Text, s)
+            dr = ExecuteReader(gDBConnection1, CommandType.Text, sSQL)
             If dr.Read Then
                 If sNullToEmpty(dr("medical_history_pre")) <> "" Then
                     ' Pre history goes before the existing text and post history after it,
                     ' each joined by CRLF, so text already in the box stays in the middle.
-                    txtMedicalHistory.Text = sNullToEmpty(dr("medical_history_pre")) & Chr(13) & Chr(10) & txtMedicalHistory.Text
+                    txtMedicalHistory.Text = sNullToEmpty(dr("medical_history_pre")) & vbCrLf & txtMedicalHistory.Text
                 End If
                 If sNullToEmpty(dr("medical_history_post")) <> "" Then
-                    txtMedicalHistory.Text = txtMedicalHistory.Text & Chr(13) & Chr(10) & sNullToEmpty(dr("medical_history_post"))
+                    txtMedicalHistory.Text = txtMedicalHistory.Text & vbCrLf & sNullToEmpty(dr("medical_history_post"))
                 End If
             End If
         Catch ex As Exception
@@ -176,13 +175,13 @@ Partial Public Class Summary
             ' reason are tab separated and slots are CRLF separated. When the first slot is
             ' missing, the text starts with a line break.
             If Not dr.IsDBNull(0) And Not dr.IsDBNull(1) Then
-                FutureAppointmentsInfo = dtNullToEmpty(dr(0)).ToShortDateString & Chr(9) & sNullToEmpty(dr(1))
+                FutureAppointmentsInfo = dtNullToEmpty(dr(0)).ToShortDateString & vbTab & sNullToEmpty(dr(1))
             End If
             If Not dr.IsDBNull(2) And Not dr.IsDBNull(3) Then
-                FutureAppointmentsInfo = FutureAppointmentsInfo & Chr(13) & Chr(10) & dtNullToEmpty(dr(2)).ToShortDateString & Chr(9) & sNullToEmpty(dr(3))
+                FutureAppointmentsInfo = FutureAppointmentsInfo & vbCrLf & dtNullToEmpty(dr(2)).ToShortDateString & vbTab & sNullToEmpty(dr(3))
             End If
             If Not dr.IsDBNull(4) And Not dr.IsDBNull(5) Then
-                FutureAppointmentsInfo = FutureAppointmentsInfo & Chr(13) & Chr(10) & dtNullToEmpty(dr(4)).ToShortDateString & Chr(9) & sNullToEmpty(dr(5))
+                FutureAppointmentsInfo = FutureAppointmentsInfo & vbCrLf & dtNullToEmpty(dr(4)).ToShortDateString & vbTab & sNullToEmpty(dr(5))
             End If
 
         End If
@@ -202,11 +201,7 @@ Partial Public Class Summary
 
     Private Sub btnScrollDown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnScrollDown.Click
         Dim tmpPoint As Point = fgHistory.ScrollPosition
-        If tmpPoint.Y = 0 Then
-            tmpPoint.Y = tmpPoint.Y - 100
-        Else
-            tmpPoint.Y = tmpPoint.Y - 100
-        End If
+        tmpPoint.Y = tmpPoint.Y - 100
         fgHistory.ScrollPosition = tmpPoint
     End Sub
 
@@ -261,7 +256,6 @@ Partial Public Class Summary
         dr.Close()
     End Sub
     Private Sub SwPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SwPrint.Click
-        Dim PatientName As String = gnCurrentPatientName
         Dim ReportHeader As String
 
 
@@ -280,7 +274,7 @@ Partial Public Class Summary
         If printStyle.SelectedIndex = 0 Then
             ' In the grid print header a tab moves to the next alignment section. The three
             ' leading and trailing line breaks pad the header.
-            ReportHeader = vbCrLf & vbCrLf & vbCrLf & PatientName & Chr(9) & chiropractor & vbCrLf & address & vbCrLf & phone & Chr(9) & Format(Date.Now, "d") & vbCrLf & vbCrLf & vbCrLf
+            ReportHeader = vbCrLf & vbCrLf & vbCrLf & gnCurrentPatientName & vbTab & chiropractor & vbCrLf & address & vbCrLf & phone & vbTab & Format(Date.Now, "d") & vbCrLf & vbCrLf & vbCrLf
 
             fgMod.Refresh()
             ' fgMod is only the print source and is kept off screen.
@@ -307,7 +301,7 @@ Partial Public Class Summary
             fgMod.PrintParameters.Header = ReportHeader
             ' The leading tab moves the page text to the next footer section. {0} is the
             ' current page and {1} the page count.
-            fgMod.PrintParameters.Footer = Chr(9) & "Page {0} of {1}"
+            fgMod.PrintParameters.Footer = vbTab & "Page {0} of {1}"
             fgMod.PrintParameters.PrintGridFlags = PrintGridFlags.FitToPageWidth
             fgMod.PrintParameters.PrintDocument.DocumentName = gnCurrentPatientName
 
@@ -320,8 +314,8 @@ Partial Public Class Summary
             prev.PrintPreviewControl.ToolBars.File.Reflow.Visible = False
             prev.PrintPreviewControl.ToolBars.Navigation.HistoryPrev.Visible = False
             prev.PrintPreviewControl.ToolBars.Navigation.HistoryNext.Visible = False
-            CType(prev.PrintPreviewControl.ToolBars.Page, C1.Win.C1Preview.C1PrintPreviewControl.PreviewToolBar).ToolStrip.Visible = False
-            CType(prev.PrintPreviewControl.ToolBars.Text, C1.Win.C1Preview.C1PrintPreviewControl.PreviewToolBar).ToolStrip.Visible = False
+            prev.PrintPreviewControl.ToolBars.Page.ToolStrip.Visible = False
+            prev.PrintPreviewControl.ToolBars.Text.ToolStrip.Visible = False
             prev.PrintPreviewControl.ToolBars.Zoom.DropZoomFactor.Visible = False
             prev.PrintPreviewControl.ToolBars.Zoom.ZoomFactor.Visible = False
             prev.PrintPreviewControl.ToolBars.Zoom.ZoomTool.Visible = False
@@ -336,7 +330,7 @@ Partial Public Class Summary
             For Each r In fgHistory.Rows
                 ' This loop rewrites the grid cells themselves, so tabs in colTreatments stay
                 ' replaced by spaces after the report closes.
-                r.Item("colTreatments") = Replace(r.Item("colTreatments"), Chr(9), " ")
+                r.Item("colTreatments") = Replace(r.Item("colTreatments"), vbTab, " ")
             Next
 
             If gPrintTravelCardOldestToNewest = True Then
