@@ -21,18 +21,12 @@ Partial Public Class Summary
 
         Dim myRow As Row
         Dim rowpos As Integer = 0
-        Dim counter As Integer = 1
-        Dim n As Integer = 0
-        Dim x As Integer = 0
         Dim SOAP As New ArrayList
-        Dim column As Integer = 5
-        Dim fgHistoryRowsCount As Integer = fgHistory.Rows.Count
-        Dim i, j, I2, fgHistoryColumnCount As Integer
-        Dim lineColor As Color
+        Dim lastColumn As Integer = 5
+        Dim i, j, col, fgHistoryColumnCount As Integer
 
         fgHistoryColumnCount = 5
-        Dim tempList As ArrayList
-        tempList = New ArrayList()
+        Dim tempList As New ArrayList
 
         'this an arraylist to contain the column information for 
         'each visit_date column.
@@ -59,15 +53,14 @@ Partial Public Class Summary
         ' rows 10 to 14.
         For Each myRow In fgHistory.Rows
 
-            I2 = 0
-            For I2 = 0 To column
+            For col = 0 To lastColumn
                 ' Header-text cells and hidden history rows add nothing to the grid.
-                If Not (fgHistory(rowpos, I2) = "Subjective" Or fgHistory(rowpos, I2) = "Objective" Or fgHistory(rowpos, I2) = "Treatments Performed" Or fgHistory(rowpos, I2) = "Plan" Or fgHistory(rowpos, I2) = "Assessment") And fgHistory.Rows(rowpos).IsVisible Then
+                If Not (fgHistory(rowpos, col) = "Subjective" Or fgHistory(rowpos, col) = "Objective" Or fgHistory(rowpos, col) = "Treatments Performed" Or fgHistory(rowpos, col) = "Plan" Or fgHistory(rowpos, col) = "Assessment") And fgHistory.Rows(rowpos).IsVisible Then
                     ' Column 0 holds the visit date, not a note.
-                    If Not I2 = 0 Then
+                    If Not col = 0 Then
 
                         ' Each pass appends all five fields again. When every pass on the row has
-                        ' added, item I2 (1 to 5) gives Subjective, Objective, Assessment, Plan,
+                        ' added, item col (1 to 5) gives Subjective, Objective, Assessment, Plan,
                         ' then Treatments from the second copy, matching the S-O-A-P-T labels.
                         tempList.Add(fgHistory(rowpos, "colTreatments"))
                         tempList.Add(fgHistory(rowpos, "colSubjective"))
@@ -75,34 +68,33 @@ Partial Public Class Summary
                         tempList.Add(fgHistory(rowpos, "colAssessment"))
                         tempList.Add(fgHistory(rowpos, "colPlan"))
 
-                        fgMod.Rows(CInt(I2 + (rowpos * fgHistoryColumnCount)) - 1).Visible = True
-                        fgMod(CInt(I2 + (rowpos * fgHistoryColumnCount)) - 1, 3) = tempList.Item(I2)
+                        fgMod.Rows(col + rowpos * fgHistoryColumnCount - 1).Visible = True
+                        fgMod(col + rowpos * fgHistoryColumnCount - 1, 3) = tempList.Item(col)
                         ' This only strips \rtf1, braces and \par, so any other RTF control words
                         ' stay in the text.
-                        fgMod(CInt(I2 + (rowpos * fgHistoryColumnCount)) - 1, 3) = Replace(fgMod(CInt(I2 + (rowpos * fgHistoryColumnCount)) - 1, 3), "\rtf1", "")
-                        fgMod(CInt(I2 + (rowpos * fgHistoryColumnCount)) - 1, 3) = Replace(fgMod(CInt(I2 + (rowpos * fgHistoryColumnCount)) - 1, 3), "{", "")
-                        fgMod(CInt(I2 + (rowpos * fgHistoryColumnCount)) - 1, 3) = Replace(fgMod(CInt(I2 + (rowpos * fgHistoryColumnCount)) - 1, 3), "}", "")
-                        fgMod(CInt(I2 + (rowpos * fgHistoryColumnCount)) - 1, 3) = Replace(fgMod(CInt(I2 + (rowpos * fgHistoryColumnCount)) - 1, 3), "\par", vbCrLf)
+                        fgMod(col + rowpos * fgHistoryColumnCount - 1, 3) = Replace(fgMod(col + rowpos * fgHistoryColumnCount - 1, 3), "\rtf1", "")
+                        fgMod(col + rowpos * fgHistoryColumnCount - 1, 3) = Replace(fgMod(col + rowpos * fgHistoryColumnCount - 1, 3), "{", "")
+                        fgMod(col + rowpos * fgHistoryColumnCount - 1, 3) = Replace(fgMod(col + rowpos * fgHistoryColumnCount - 1, 3), "}", "")
+                        fgMod(col + rowpos * fgHistoryColumnCount - 1, 3) = Replace(fgMod(col + rowpos * fgHistoryColumnCount - 1, 3), "\par", vbCrLf)
                     End If
                 End If
 
 
                 ' The date is written into every row of the block so that merging shows it once.
                 If Not fgHistory(rowpos, 0) = "Visit Date" Then
-                    fgMod(CInt(I2 + (rowpos * fgHistoryColumnCount)), 1) = fgHistory(rowpos, 0)
+                    fgMod(col + rowpos * fgHistoryColumnCount, 1) = fgHistory(rowpos, 0)
                 End If
 
 
                 ' Labels land five rows ahead, on the rows the next history row's notes fill. An
                 ' empty one is hidden here, and the next row shows it again when it writes a note
                 ' there.
-                For j = 1 To 5 Step 1
-                    fgMod(CInt(j + ((rowpos * fgHistoryColumnCount) + 4)), 2) = SOAP.Item(j - 1)
+                For j = 1 To 5
+                    fgMod(j + rowpos * fgHistoryColumnCount + 4, 2) = SOAP.Item(j - 1)
                     fgMod.AutoSizeCol(2)
 
-                    If fgMod(CInt(j + ((rowpos * fgHistoryColumnCount) + 4)), 3) = Nothing Then fgMod.Rows(CInt(j + ((rowpos * fgHistoryColumnCount) + 4))).Visible = False
+                    If fgMod(j + rowpos * fgHistoryColumnCount + 4, 3) = Nothing Then fgMod.Rows(j + rowpos * fgHistoryColumnCount + 4).Visible = False
                 Next
-                counter = counter + 1
 
             Next
 
@@ -181,7 +173,7 @@ Partial Public Class Summary
             strSql = "SELECT  a.start_dt  " & _
                      "FROM appointments a " & _
                        "WHERE a.case_id=" & CaseId.ToString & " AND a.patient_id = " & PatientId.ToString & "and a.start_dt > '" & _
-                                 Now.AddDays(+1).ToString("u").Substring(0, 10) & "' "
+                                 Now.AddDays(1).ToString("u").Substring(0, 10) & "' "
             strSql += " and (status_id not in (3,4) or status_id is null) ORDER BY a.start_dt DESC "
 
 
