@@ -557,7 +557,6 @@ insert into keys (table_name, column_name, last_key)
     union all select 'phys_exam_daily_treatments_detail', 'daily_id', coalesce(max(daily_id), 0) + 1 from phys_exam_daily_treatments_detail
     union all select 'scenario', 'scenario_id', coalesce(max(scenario_id), 0) + 1 from scenario;
 
--- issue 5
 -- Patient 4 (Linda Novak): case 6, no visits yet (SOAP/Exam Today make the first one); an
 -- appointment today for the scheduler link.
 insert into patient (patient_id, first_name, last_name, birth_dt, office_id) values
