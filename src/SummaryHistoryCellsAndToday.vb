@@ -373,12 +373,11 @@ Partial Public Class Summary
 
     Private Sub pbExamToday_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbExamToday.Click
         Dim VisitId As Integer = 0
-        Dim VisitDate As String = ""
-        Dim bResp As Boolean
+        Dim FromKiosk As String = ""
         Dim dv As Melralin.Solutions.chirowrite.patient.PriorVisits
 
         If gEnabledScenarios Then
-            bResp = ExistsAnyVisit(PatientId, CaseId, Today.ToString("u").Substring(0, 10), VisitId, VisitDate)
+            ExistsAnyVisit(PatientId, CaseId, Today.ToString("u").Substring(0, 10), VisitId, FromKiosk)
             ' A scenario is offered only when no visit exists today, or when overlaying a
             ' scenario onto an existing visit is allowed.
             If VisitId < 0 Or (gAllowScenarioOverlayOnExistingVisit And VisitId > 0) Then
@@ -408,7 +407,7 @@ Partial Public Class Summary
     Private Sub ActionToday(ByVal Origin As Integer, ByVal VisitDate As String)
         Dim bLinkVisitWithScheduler As Boolean
         Dim bMakeAssignedProviderTreatingProvider As Boolean
-        Dim VisitId As Integer = 0, ExamVisitTypeId As Integer = -1, ReturnMessage As String = "", bVisitCreatedNow As Boolean = False, bResp As Boolean, sql As String
+        Dim VisitId As Integer = 0, ExamVisitTypeId As Integer = -1, FromKiosk As String = "", sql As String
         Dim VisitTypeId As Integer
         Dim dlg As GetExamType
         Dim dlgSOAP As GetExamType
@@ -418,8 +417,8 @@ Partial Public Class Summary
         If Origin = 2 Then VisitId = -1
         bMakeAssignedProviderTreatingProvider = False
         bLinkVisitWithScheduler = False
-        bResp = ExistsAnyVisit(PatientId, CaseId, VisitDate, VisitId, ReturnMessage)
-        If VisitId < 0 Or ReturnMessage = "Y" Then
+        ExistsAnyVisit(PatientId, CaseId, VisitDate, VisitId, FromKiosk)
+        If VisitId < 0 Or FromKiosk = "Y" Then
             ' first if dialog for exams
             If gAskExamType And Origin = 2 And _VisitTypeId = 0 Then
                 dlg = New GetExamType("Exam")
@@ -437,7 +436,7 @@ Partial Public Class Summary
         ' "Y" means an existing visit is reused, and its type is rewritten. The default is 2
         ' for SOAP and 4 for an exam; a dialog choice overrides the default, and _VisitTypeId
         ' overrides both.
-        If ReturnMessage = "Y" Then
+        If FromKiosk = "Y" Then
             If Origin = 1 Then
                 VisitTypeId = 2
             Else
@@ -456,7 +455,7 @@ Partial Public Class Summary
         End If
         ' The treating provider is set only for a reused visit, a newly inserted visit (-1) or
         ' a copied visit (-2), and never for an ordinary existing visit.
-        If ReturnMessage = "Y" Or VisitId = -1 Or VisitId = -2 Then bMakeAssignedProviderTreatingProvider = True
+        If FromKiosk = "Y" Or VisitId = -1 Or VisitId = -2 Then bMakeAssignedProviderTreatingProvider = True
         If VisitId = -1 Then
             bLinkVisitWithScheduler = True
             ' If the insert fails, the method stops before any scheduler link or workflow
@@ -469,7 +468,7 @@ Partial Public Class Summary
             VisitId = gLastCopyVisitId
         Else
         End If
-        If gSchedulerEnabled And (bLinkVisitWithScheduler Or ReturnMessage = "Y") Then LinkVisitWithAppointment(VisitId, gCurrentPatientFirstName + " " + gCurrentPatientLastName)
+        If gSchedulerEnabled And (bLinkVisitWithScheduler Or FromKiosk = "Y") Then LinkVisitWithAppointment(VisitId, gCurrentPatientFirstName + " " + gCurrentPatientLastName)
         ' The assigned provider setting is checked first. The logged-on provider is used only
         ' when the assigned-provider rule does not apply.
         If bMakeAssignedProviderTreatingProvider And gMakeAssignedProviderTreatingProvider And gnCurrentProviderId > 0 Then
