@@ -62,7 +62,7 @@ Partial Public Class Summary
             If intNullToEmpty(dataReader("cnt")) = 1 And dataReader.IsDBNull(5) Then
                 _CaseCount.Add(0)
             Else
-                Dim dtStartVisitCount, dtStartCase As Date
+                Dim dtStartVisitCount As Date
                 Dim StartVisitCount As Integer
                 Dim Count As Integer
                 dtStartVisitCount = dtNullToEmpty(dataReader("visit_count_start_dt"))

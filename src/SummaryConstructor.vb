@@ -194,7 +194,6 @@ Partial Public Class Summary
             If gAutoLoadExternalImages Then
                 If gExistingImagesPath <> "" Then
                     Dim nExternalId As Integer
-                    Dim sID As String
 
                     If gEclipseEnabled Then
                         sSelect = "select eclipse_patient_id from patient where patient_id = " & PatientId.ToString
